@@ -763,7 +763,7 @@ Partial Public Class MainForm
                 sb = New StringBuilder
                 sb.Append(FB_Dialog.SelectedPath)
 
-                Dim psT() As String = sb.ToString.Split("\"c)
+                Dim psT() As String = sb.ToString.Split("\"c, "/"c)
                 ' The menu file is named after the chosen folder. Example: ...\Clips becomes
                 ' ...\Clips\Clips plus "." and Menuatbt.
                 fname = psT(psT.Length - 1)
@@ -854,7 +854,7 @@ Partial Public Class MainForm
                     sb = New StringBuilder
                     sb.Append(FB_Dialog.SelectedPath)
 
-                    Dim psT() As String = sb.ToString.Split("\"c)
+                    Dim psT() As String = sb.ToString.Split("\"c, "/"c)
                     fname = psT(psT.Length - 1)
                     sb.Append("\" & fname & "." & AppControl.Menuatbt)
 
@@ -928,7 +928,7 @@ Partial Public Class MainForm
                         sb = New StringBuilder
                         sb.Append(FB_Dialog.SelectedPath)
 
-                        Dim psT() As String = sb.ToString.Split("\"c)
+                        Dim psT() As String = sb.ToString.Split("\"c, "/"c)
                         fname = psT(psT.Length - 1)
                         sb.Append("\" & fname & "." & AppControl.Menuatbt)
 
@@ -1099,6 +1099,12 @@ Partial Public Class MainForm
         ' BallMiniFlg makes the next activation restore the full form instead of the ball.
         Me.WindowState = FormWindowState.Minimized
         BallMiniFlg = True
+    End Sub
+
+    Private Sub PB_Ball_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If (e.Button And Windows.Forms.MouseButtons.Left) = Windows.Forms.MouseButtons.Left Then
+            mousePoint = e.Location
+        End If
     End Sub
 
     Private Sub PB_Ball_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PB_Ball.MouseMove

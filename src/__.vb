@@ -216,6 +216,10 @@ Module 設定
         名前変更 = 50
         テキスト入力 = 55
         テキスト変更 = 56
+        ﾃｷｽﾄ登録 = テキスト入力
+        ﾃｷｽﾄ変更 = テキスト変更
+        ﾌﾞｯｸﾏｰｸ登録 = 57
+        ﾌｫﾙﾀﾞ登録 = 58
 
         空項目へ登録 = 60
         空項目の登録 = 61
@@ -250,6 +254,8 @@ Module 設定
 
         UnDo = -500
         ReDo = 500
+
+        TEMP = 400
     End Enum
 
     Public Sub Start_Set(ByVal K_Form As MainForm, ByVal F_Menu As ToolStripMenuItem)
@@ -457,7 +463,7 @@ Module 設定
             D_Menu.DataAtbt = SvFormat.Add
             D_Menu.AddOffset = -999
             D_Menu.IMageFile = FileName
-            Dim N_Menu() As String = FileName.Split(CChar("\"))
+            Dim N_Menu() As String = FileName.Split(CChar("\"), CChar("/"))
             FMenu.Idx = "1"
             Call FMenu_Tbl_Set(K_Form, FMenu, D_Menu, MenuOperation.挿入, N_Menu(N_Menu.Length - 2))
             Call Add_Image_from_ImFile(FMenu, FileName)

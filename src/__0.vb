@@ -651,13 +651,13 @@ Module 関数0
 
         Dim Sb As New System.Text.StringBuilder
         Try
-            Dim Temps() As String = AppControl.UseMenuFile.Split("\")
+            Dim Temps() As String = AppControl.UseMenuFile.Split("\"c, "/"c)
             Sb.Append("使用中　：　" & UseMenu_Get)
             For Ct0 As Integer = 0 To FMenu.TMenu.Length - 1
                 If FMenu.TMenu(Ct0).DataAtbt = SvFormat.Add Then
                     ' For Add entries IMageFile holds a file path, and its parent folder name is
                     ' listed; ...\Work\list.dat gives Work.
-                    Dim S() As String = FMenu.TMenu(Ct0).IMageFile.Split("\")
+                    Dim S() As String = FMenu.TMenu(Ct0).IMageFile.Split("\"c, "/"c)
                     Sb.Append(" , " & S(S.Length - 2))
                 End If
             Next
@@ -678,7 +678,7 @@ Module 関数0
     Public Function UseMenu_Get() As String
         Dim RSt As String = ""
         Try
-            Dim Temps() As String = AppControl.UseMenuFile.Split("\")
+            Dim Temps() As String = AppControl.UseMenuFile.Split("\"c, "/"c)
             RSt = Temps(Temps.Length - 2)
 
         Catch ex As Exception
@@ -1273,7 +1273,7 @@ Module 関数0
     ''' <summary>
     ''' Image gives the file's folder plus the image folder name, Menu gives the file's folder, and
     ''' FName gives the last part. For D:\m\list.dat, Menu gives D:\m and FName gives list.dat. A
-    ''' name with no backslash throws and gives "".
+    ''' name with no backslash or slash throws and gives "".
     ''' </summary>
     Public Function Dir_Name_Get(ByVal FileName As String,
                                  ByVal FolName As Folder) As String
@@ -1284,18 +1284,18 @@ Module 関数0
         Try
             Select Case FolName
                 Case Folder.Image
-                    Cktemp = FileName.Split("\")
+                    Cktemp = FileName.Split("\"c, "/"c)
                     OutDir = (FileName.Remove(FileName.Length - Cktemp(Cktemp.Length - 1).Length - 1,
                                               Cktemp(Cktemp.Length - 1).Length + 1)) &
                                               "\" & FolderName(FolName)
 
                 Case Folder.Menu
-                    DirTemp = FileName.Split("\")
+                    DirTemp = FileName.Split("\"c, "/"c)
                     OutDir = FileName.Remove(FileName.Length - DirTemp(DirTemp.Length - 1).Length - 1,
                                               DirTemp(DirTemp.Length - 1).Length + 1)
 
                 Case Folder.FName
-                    NmPath = FileName.Split("\")
+                    NmPath = FileName.Split("\"c, "/"c)
                     OutDir = NmPath(NmPath.Length - 1)
 
             End Select

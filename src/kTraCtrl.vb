@@ -47,7 +47,7 @@ Partial Module 設定
             BallSize.Y = 35
             TTipTime = 2000
             ImageSize = 16
-            FormMiniWidth = 62
+            FormMiniWidth = 82 'ﾌｧｲﾙ項目・枠の幅 (Monoの描画で62では後続項目が隠れる)
             FormMiniPlus = 18
             TexPlus = 20
             MenuPlus = 1

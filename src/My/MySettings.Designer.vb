@@ -52,3 +52,14 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.kTra.My.MySettings
+            Get
+                Return Global.kTra.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
