@@ -1,0 +1,97 @@
+''' <summary>
+''' Copies made in other programs reach the bar through the clipboard viewer chain and the
+''' subclassed window procedure; activation leaving the program shrinks the bar to the ball.
+''' </summary>
+Public Class ClipboardTests
+    <Fact>
+    Public Sub Copy_In_Another_Program_Becomes_The_First_Auto_Entry_Once()
+        Bar.Run(Sub()
+                    Dim file As String = New_Menu(Text_Entry("mine"))
+                    Dim form As MainForm = Open_Bar()
+                    Try
+                        Other_Program_Front()
+                        Copy_Outside("alpha" & vbLf & "second line")
+                        Assert.True(Wait_Until(Function() Auto_Entries.Length = 1))
+                        ' The label is the first 15 characters of the text.
+                        Assert.Equal("alpha" & vbLf & "second li", Auto_Entries(0))
+                        Assert.Contains(MsgTbl.Auto, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+
+                        Copy_Outside("beta")
+                        Assert.True(Wait_Until(Function() Auto_Entries.Length = 2))
+                        ' 重複ﾁｪｯｸ is on: the same text copied again is not taken a second time.
+                        Copy_Outside("alpha" & vbLf & "second line")
+                        Pump(1000)
+                        Assert.Equal({"beta", "alpha" & vbLf & "second li"}, Auto_Entries)
+                        Assert.Equal({MsgTbl.Auto, "beta", "alpha" & vbLf & "second li", "mine"}, File_Texts(file))
+                        Assert.Empty(Messages)
+                    Finally
+                        Close_Bar(form)
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Auto_Folder_Keeps_The_Set_Number_Of_Copies()
+        Bar.Run(Sub()
+                    New_Menu()
+                    Dim form As MainForm = Open_Bar()
+                    Try
+                        AppControl.AutoClipNo = 2
+                        Other_Program_Front()
+                        For Each text As String In {"one", "two", "three"}
+                            Copy_Outside(text)
+                            Assert.True(Wait_Until(Function() Auto_Entries.FirstOrDefault = text))
+                        Next
+                        Assert.Equal({"three", "two"}, Auto_Entries)
+                    Finally
+                        Close_Bar(form)
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Copy_Made_While_The_Bar_Is_In_Front_Is_Not_Taken()
+        Bar.Run(Sub()
+                    New_Menu()
+                    Dim form As MainForm = Open_Bar()
+                    Try
+                        Other_Program_Front()
+                        form.Activate()
+                        Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle))
+                        Copy_Outside("not taken")
+                        Pump(1000)
+                        Assert.Empty(Auto_Entries)
+                    Finally
+                        Close_Bar(form)
+                    End Try
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Bar_Turns_Into_The_Ball_After_Another_Program_Is_Activated_And_Comes_Back()
+        Bar.Run(Sub()
+                    New_Menu()
+                    Dim form As MainForm = Open_Bar()
+                    Try
+                        AppControl.FormChangeTime = 300
+                        Other_Program_Front()
+                        Assert.True(Wait_Until(Function() form.PB_Ball.Visible))
+                        Assert.False(form.MainMenu.Visible)
+                        Assert.Equal(FormBorderStyle.None, form.FormBorderStyle)
+                        Assert.False(form.Region.IsVisible(0, 0))
+                        Assert.True(form.Region.IsVisible(17, 17))
+
+                        ' A double click minimizes the ball; the next activation brings back the bar.
+                        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                            .Invoke(form.PB_Ball, {New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)})
+                        Assert.True(Wait_Until(Function() form.WindowState = FormWindowState.Minimized))
+                        form.WindowState = FormWindowState.Normal
+                        form.Activate()
+                        Assert.True(Wait_Until(Function() form.MainMenu.Visible))
+                        Assert.False(form.PB_Ball.Visible)
+                    Finally
+                        Close_Bar(form)
+                    End Try
+                End Sub)
+    End Sub
+End Class
