@@ -149,6 +149,16 @@ Console.WriteLine("MSG " & Messages.Last.Replace(vbLf, " | "))
         Return form
     End Function
 
+    ' Opens the bar on the menu in use, hands it to the body, and leaves it again.
+    Friend Sub With_Bar(ByVal body As Action(Of MainForm))
+        Dim form As MainForm = Open_Bar()
+        Try
+            body(form)
+        Finally
+            Close_Bar(form)
+        End Try
+    End Sub
+
     ' Leaves the bar as End_Ope does, without ending the process that runs the tests.
     Friend Sub Close_Bar(ByVal form As MainForm)
         form.UnSubClass(CInt(form.Handle))
@@ -183,7 +193,8 @@ Console.WriteLine("MSG " & Messages.Last.Replace(vbLf, " | "))
     Friend Sub On_Dialog(ByVal answer As Action(Of Form))
         Dim t As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
-                               Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(o) o.Visible AndAlso o.Modal)
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(
+                                   Function(o) o.Visible AndAlso o.Modal AndAlso Not o.GetType.Name.Contains("MessageBox"))
                                If f Is Nothing Then Return
                                t.Dispose()
                                answer(f)

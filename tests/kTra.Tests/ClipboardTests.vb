@@ -7,8 +7,7 @@ Public Class ClipboardTests
     Public Sub Copy_In_Another_Program_Becomes_The_First_Auto_Entry_Once()
         Bar.Run(Sub()
                     Dim file As String = New_Menu(Text_Entry("mine"))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Other_Program_Front()
                         Copy_Outside("alpha" & vbLf & "second line")
                         Assert.True(Wait_Until(Function() Auto_Entries.Length = 1))
@@ -24,9 +23,7 @@ Public Class ClipboardTests
                         Assert.Equal({"beta", "alpha" & vbLf & "second li"}, Auto_Entries)
                         Assert.Equal({MsgTbl.Auto, "beta", "alpha" & vbLf & "second li", "mine"}, File_Texts(file))
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -34,8 +31,7 @@ Public Class ClipboardTests
     Public Sub Auto_Folder_Keeps_The_Set_Number_Of_Copies()
         Bar.Run(Sub()
                     New_Menu()
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         AppControl.AutoClipNo = 2
                         Other_Program_Front()
                         For Each text As String In {"one", "two", "three"}
@@ -43,9 +39,7 @@ Public Class ClipboardTests
                             Assert.True(Wait_Until(Function() Auto_Entries.FirstOrDefault = text))
                         Next
                         Assert.Equal({"three", "two"}, Auto_Entries)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -53,17 +47,14 @@ Public Class ClipboardTests
     Public Sub Copy_Made_While_The_Bar_Is_In_Front_Is_Not_Taken()
         Bar.Run(Sub()
                     New_Menu()
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Other_Program_Front()
                         form.Activate()
                         Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle))
                         Copy_Outside("not taken")
                         Pump(1000)
                         Assert.Empty(Auto_Entries)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -71,8 +62,7 @@ Public Class ClipboardTests
     Public Sub Bar_Turns_Into_The_Ball_After_Another_Program_Is_Activated_And_Comes_Back()
         Bar.Run(Sub()
                     New_Menu()
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         AppControl.FormChangeTime = 300
                         Other_Program_Front()
                         Assert.True(Wait_Until(Function() form.PB_Ball.Visible))
@@ -89,9 +79,7 @@ Public Class ClipboardTests
                         form.Activate()
                         Assert.True(Wait_Until(Function() form.MainMenu.Visible))
                         Assert.False(form.PB_Ball.Visible)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 End Class

@@ -7,8 +7,7 @@ Public Class EntryTests
     Public Sub Clicking_A_Stored_Text_Puts_It_On_The_Clipboard_At_The_Top_And_In_A_Folder()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("top"), Folder_Entry("folder", Text_Entry("inner1"), Text_Entry("inner2")))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Click(Item(form, 1), settle:=0)
                         Assert.True(Wait_Until(Function() form.MainMenu.BackColor = ClipColorControl.ClipGet, 1000))
                         Assert.Equal("top", Shell("xsel", "-b -o"))
@@ -18,9 +17,7 @@ Public Class EntryTests
                         Click(Item(form, 2, 2))
                         Assert.Equal("inner2", Shell("xsel", "-b -o"))
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -28,8 +25,7 @@ Public Class EntryTests
     Public Sub Clicking_A_URL_Entry_Opens_It_Instead_Of_Copying()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("http://example.invalid/page"))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Assert.Equal("(U) http://example.invalid/page", Item(form, 1).Text)
                         Assert.Equal(ClipColorControl.Url, Item(form, 1).BackColor)
                         Copy_Outside("before")
@@ -37,9 +33,7 @@ Public Class EntryTests
                         ' Process.Start got the address; Mono here has no URL handler, and Do_Ope says so.
                         Assert.True(Wait_Until(Function() Messages.Any(Function(m) m.EndsWith(" 動作"))))
                         Assert.Equal("before", Shell("xsel", "-b -o"))
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -47,8 +41,7 @@ Public Class EntryTests
     Public Sub Right_Click_Rename_In_A_Folder_Renames_That_Entry_Alone()
         Bar.Run(Sub()
                     Dim file As String = New_Menu(Text_Entry("inner2"), Folder_Entry("folder", Text_Entry("inner1"), Text_Entry("inner2")))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Click(Item(form, 2))
                         Click(Item(form, 2, 2), 3)
                         Assert.True(form.ContMenu.Visible)
@@ -64,9 +57,7 @@ Public Class EntryTests
                         Assert.True(Wait_Until(Function() Item(form, 2, 2).Text = "renamed"))
                         Assert.Equal({"inner2", "folder", "inner1", "renamed"}, File_Texts(file))
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -74,8 +65,7 @@ Public Class EntryTests
     Public Sub Register_After_A_Right_Click_Adds_The_Copy_After_That_Entry()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("first"), Text_Entry("last"))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         AppControl.AutoClip = False
                         Other_Program_Front()
                         Copy_Outside("pasted")
@@ -90,9 +80,7 @@ Public Class EntryTests
                         Assert.True(Wait_Until(Function() form.MainMenu.Items.Count = 4))
                         Assert.Equal({"ファイル", "first", "pasted", "last"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 End Class

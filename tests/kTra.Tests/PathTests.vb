@@ -20,8 +20,7 @@ Public Class PathTests
         Bar.Run(Sub()
                     Dim file As String = New_Menu(Text_Entry("kept"))
                     Dib_Entry(file, "pic", 7)
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Dim root As String = Path.GetDirectoryName(Path.GetDirectoryName(file))
                         Dim saved As String = root & "/a/b/menu2"
                         Directory.CreateDirectory(saved)
@@ -52,9 +51,7 @@ Public Class PathTests
                         Assert.True(Wait_Until(Function() form.MainMenu.Items.Count = 3))
                         Assert.Equal("kept", form.MainMenu.Items(1).Text)
                         Assert.Equal(saved & "/menu2.pkTr", AppControl.UseMenuFile)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -64,8 +61,7 @@ Public Class PathTests
                     Dim added As String = New_Menu(Text_Entry("a1"))
                     Dib_Entry(added, "pic", 7)
                     New_Menu(Text_Entry("b1"))
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Choose_Folder(form, Path.GetDirectoryName(added))
                         Click(form.F_Menu)
                         Click(form.Add_Menu)
@@ -90,9 +86,7 @@ Public Class PathTests
                         Assert.True(Wait_Until(Function() description IsNot Nothing))
                         Assert.EndsWith("使用中　：　menu1 , menu1", description)
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 End Class

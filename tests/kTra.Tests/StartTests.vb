@@ -3,6 +3,34 @@
 ''' </summary>
 Public Class StartTests
     <Fact>
+    Public Sub First_Start_Asks_For_The_Menu_Folder_And_Makes_The_Menu_There()
+        Bar.Run(Sub()
+                    Dim folder As String = Path.Combine(Path.GetTempPath, "ktra-" & Guid.NewGuid.ToString("N"), "k", "menu1")
+                    Directory.CreateDirectory(folder)
+                    My.Settings.kTraCtrl = ""
+                    Dim form As New MainForm
+                    Choose_Folder(form, folder)
+                    form.Show()
+                    Try
+                        Assert.True(Wait_Until(Function() Messages.Count = 2))
+                        Assert.Equal({MsgTbl.MenuMkSlct, MsgTbl.StartMsg}, Messages)
+                        Assert.True(IO.File.Exists(folder & "/menu1.pkTr"))
+                        Assert.True(Directory.Exists(folder & "/Image"))
+                        Assert.Equal(folder & "\menu1.pkTr", AppControl.UseMenuFile)
+                        Assert.True(form.MainMenu.Visible)
+                    Finally
+                        Close_Bar(form)
+                    End Try
+
+                    Messages.Clear()
+                    With_Bar(Sub(again)
+                                 Assert.Equal(folder & "\menu1.pkTr", AppControl.UseMenuFile)
+                                 Assert.Empty(Messages)
+                             End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Next_Start_Opens_The_Menu_File_Kept_In_The_Settings()
         Bar.Run(Sub()
                     Dim file As String = New_Menu(Text_Entry("first"), Folder_Entry("folder", Text_Entry("inner")))
@@ -12,16 +40,13 @@ Public Class StartTests
                     AppControl.UseMenuFile = ""
                     FMenu = Nothing
 
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Assert.Equal("けっとら", form.Text)
                         Assert.Equal({"ファイル", "first", "folder"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
                         Assert.Equal("inner", Item(form, 2, 1).Text)
                         Assert.True(form.MainMenu.Items.Cast(Of ToolStripItem).All(Function(i) i.Placement = ToolStripItemPlacement.Main))
                         Assert.Empty(Messages)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 
@@ -78,17 +103,14 @@ Public Class StartTests
     Public Sub Dragging_The_Ball_Moves_The_Bar_By_The_Pointer_Offset()
         Bar.Run(Sub()
                     New_Menu()
-                    Dim form As MainForm = Open_Bar()
-                    Try
+                    With_Bar(Sub(form)
                         Dim start As Point = form.Location
                         Dim raise As Action(Of String, MouseEventArgs) =
                             Sub(name, e) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.PB_Ball, {e})
                         raise("OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                         raise("OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 15, 25, 0))
                         Assert.Equal(New Point(start.X + 10, start.Y + 20), form.Location)
-                    Finally
-                        Close_Bar(form)
-                    End Try
+                    End Sub)
                 End Sub)
     End Sub
 End Class
