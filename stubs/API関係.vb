@@ -1,8 +1,9 @@
 ' Stand-in for the Windows API that the program calls (user32, gdi32 and the Windows clipboard).
 ' Windows DLLs are not to be had under Mono on Linux, so each member does on Mono/X11 what Windows
 ' does for its caller: subclassing and window messages through NativeWindow, the clipboard viewer
-' chain through the X11 XFixes selection events, window regions through Control.Region, and the
-' foreground window through the window manager's _NET_ACTIVE_WINDOW and _NET_WM_PID (libX11).
+' chain through the X11 XFixes selection events, window regions through Control.Region and the X
+' Shape extension, and the foreground window through the window manager's _NET_ACTIVE_WINDOW and
+' _NET_WM_PID (libX11, libXext, libXfixes).
 ' System.Drawing under Mono (libgdiplus) reads enhanced metafiles but cannot write them, so
 ' EMeta_File_Save answers False and no EMF file is made.
 Imports System.Runtime.InteropServices
@@ -180,14 +181,10 @@ Module API関係
             Marshal.FreeHGlobal(xevent)
         End Try
         If Not changed Then Return
+        ' The viewer's procedure hears of the change; the program subclasses its viewer first.
         For Each hwnd As Integer In Viewers.ToArray
             Dim sc As SubClassWindow = Nothing
-            If SubClasses.TryGetValue(hwnd, sc) Then
-                sc.Send(WM_DRAWCLIPBOARD, 0)
-            Else
-                Dim m As Message = Message.Create(New IntPtr(hwnd), WM_DRAWCLIPBOARD, IntPtr.Zero, IntPtr.Zero)
-                Control.FromHandle(New IntPtr(hwnd)).WindowTarget.OnMessage(m)
-            End If
+            If SubClasses.TryGetValue(hwnd, sc) Then sc.Send(WM_DRAWCLIPBOARD, 0)
         Next
     End Sub
 

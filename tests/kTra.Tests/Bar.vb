@@ -52,7 +52,6 @@ Friend Module Bar
             If f.GetType.Name.Contains("MessageBox") Then
                 Dim text As Reflection.FieldInfo = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Messages.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-Console.WriteLine("MSG " & Messages.Last.Replace(vbLf, " | "))
                 f.Close()
             End If
         Next
@@ -206,6 +205,13 @@ Console.WriteLine("MSG " & Messages.Last.Replace(vbLf, " | "))
     Friend Sub Choose_Folder(ByVal form As MainForm, ByVal folder As String)
         form.FB_Dialog.SelectedPath = folder
         On_Dialog(Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick())
+    End Sub
+
+    ' Clicks a File menu item that opens the folder dialog, and picks the folder in it.
+    Friend Sub File_Menu(ByVal form As MainForm, ByVal command As ToolStripItem, ByVal folder As String)
+        Choose_Folder(form, folder)
+        Click(form.F_Menu)
+        Click(command)
     End Sub
 
     ' Brings another program's window (an xterm) to the front, as the user does before copying.
