@@ -55,6 +55,9 @@ Public Class Func_Menu_Class
             Return
         End If
         FMenu.Idx = SelectID.ToString
+        ' Mono opens the drop-down on any button; a right click leaves only the context menu open,
+        ' since the edit chosen there rebuilds the items that the drop-down belongs to.
+        HideDropDown()
         K_Form.ContMenu.Show(Control.MousePosition)
         K_Form.Cont_Menu_Ctrl()
     End Sub

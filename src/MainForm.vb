@@ -638,6 +638,8 @@ Partial Public Class MainForm
             ActTimer.Enabled = True
             ActTimer.Start()
             Data_Form.ShowDialog()
+            ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
+            Enabled = True
         Catch ymessage As Exception
             MsgBox(ymessage.Message & " Ent_Form_Show")
         End Try
@@ -653,6 +655,8 @@ Partial Public Class MainForm
             Auto_Write_Form.Location = yp
             If Auto_Write_Form.Auto_Write_Form_Show Then
                 Auto_Write_Form.ShowDialog()
+                ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
+                Enabled = True
             End If
         Catch ymessage As Exception
             MsgBox(ymessage.Message & " Auto_Write_Form_Show")
@@ -1005,12 +1009,14 @@ Partial Public Class MainForm
         K_Set.Text = AppControl.kTra
         K_Set.TopMost = True
         K_Set.ShowDialog()
+        ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
+        Enabled = True
         TopMost = True
     End Sub
 
     Private Sub Help_Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Help_Menu.Click
         Try
-            Process.Start(HelpOnline)
+            ShellExecute(HelpOnline)
         Catch ymessage As Exception
         End Try
     End Sub

@@ -43,13 +43,13 @@ Public Class VersionInfoForm
             .Text = MsgTbl.HomePage & AppControl.HomePage
             .Links.Clear()
             ' LinkData carries the address that LinkClicked opens.
-            .Links.Add(MsgTbl.HomePage.Length - 1, AppControl.HomePage.Length, AppControl.HomePage)
+            .Links.Add(MsgTbl.HomePage.Length, AppControl.HomePage.Length, AppControl.HomePage)
         End With
     End Sub
 
     Private Sub LLb_HomePage_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LLb_HomePage.LinkClicked
         ' Opens the address with its default handler, then disposes the form.
-        Process.Start(e.Link.LinkData.ToString())
+        ShellExecute(e.Link.LinkData.ToString())
         End_Ope()
     End Sub
 End Class

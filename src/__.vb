@@ -218,8 +218,8 @@ Module 設定
         テキスト変更 = 56
         ﾃｷｽﾄ登録 = テキスト入力
         ﾃｷｽﾄ変更 = テキスト変更
-        ﾌﾞｯｸﾏｰｸ登録 = 57
-        ﾌｫﾙﾀﾞ登録 = 58
+        ﾌﾞｯｸﾏｰｸ登録 = 名前変更
+        ﾌｫﾙﾀﾞ登録 = 下層移動
 
         空項目へ登録 = 60
         空項目の登録 = 61
@@ -379,7 +379,7 @@ Module 設定
                     'ｲﾒｰｼﾞﾌｧｲﾙのｺﾋﾟｰ
                     Dim LoadDir As String = Dir_Name_Get(AppControl.UseMenuFile, Folder.Image)
                     Dim ip As Integer
-                    For ip = 0 To FMenu.FileNmTbl.Length - 1
+                    For ip = 0 To If(FMenu.FileNmTbl Is Nothing, -1, FMenu.FileNmTbl.Length - 1)
                         If FMenu.FileNmTbl(ip) Then
                             Dim In_File As String = LoadDir & "\" & ip.ToString
                             If System.IO.File.Exists(In_File) Then

@@ -3,9 +3,13 @@
 ' does for its caller: subclassing and window messages through NativeWindow, the clipboard viewer
 ' chain through the X11 XFixes selection events, window regions through Control.Region and the X
 ' Shape extension, and the foreground window through the window manager's _NET_ACTIVE_WINDOW and
-' _NET_WM_PID (libX11, libXext, libXfixes).
+' _NET_WM_PID (libX11, libXext, libXfixes). Mono gives no process a main window and its SendKeys
+' reaches only this program's own windows, so 自動貼り付け finds another program's window in the
+' window manager's client list and types into it through the XTest extension (libXtst).
 ' System.Drawing under Mono (libgdiplus) reads enhanced metafiles but cannot write them, so
-' EMeta_File_Save answers False and no EMF file is made.
+' EMeta_File_Save answers False and no EMF file is made. ShellExecute stands for the Windows shell
+' call: Mono 6.8's Process.Start(name) finds xdg-open and then starts nothing, so the name is handed
+' to xdg-open (xdg-utils) directly.
 Imports System.Runtime.InteropServices
 
 Module API関係
@@ -38,11 +42,16 @@ Module API関係
     End Function
     <DllImport("libX11.so.6")> Private Function XNextEvent(ByVal display As IntPtr, ByVal xevent As IntPtr) As Integer
     End Function
-    <DllImport("libX11.so.6")> Private Function XRaiseWindow(ByVal display As IntPtr, ByVal w As IntPtr) As Integer
-    End Function
-    <DllImport("libX11.so.6")> Private Function XSetInputFocus(ByVal display As IntPtr, ByVal w As IntPtr, ByVal revertTo As Integer, ByVal time As IntPtr) As Integer
-    End Function
     <DllImport("libX11.so.6")> Private Function XFlush(ByVal display As IntPtr) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Function XSendEvent(ByVal display As IntPtr, ByVal w As IntPtr, ByVal propagate As Boolean, _
+        ByVal mask As IntPtr, ByRef xevent As XClientMessageEvent) As Integer
+    End Function
+    <DllImport("libX11.so.6")> Private Function XStringToKeysym(ByVal name As String) As IntPtr
+    End Function
+    <DllImport("libX11.so.6")> Private Function XKeysymToKeycode(ByVal display As IntPtr, ByVal keysym As IntPtr) As Integer
+    End Function
+    <DllImport("libXtst.so.6")> Private Function XTestFakeKeyEvent(ByVal display As IntPtr, ByVal keycode As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
     End Function
     <DllImport("libXext.so.6")> Private Sub XShapeCombineRectangles(ByVal display As IntPtr, ByVal w As IntPtr, ByVal kind As Integer, ByVal x As Integer, _
         ByVal y As Integer, ByVal rects As Short(), ByVal count As Integer, ByVal op As Integer, ByVal ordering As Integer)
@@ -67,15 +76,35 @@ Module API関係
         Return XDisplay
     End Function
 
+    ' Reads a property of an X window: nitems items of the given format (a 32-bit item fills a C
+    ' long), which the caller frees with XFree; Zero when it is not set.
+    Private Function XGet(ByVal w As IntPtr, ByVal name As String, ByRef nitems As Integer, ByRef format As Integer) As IntPtr
+        Dim actualType, count, after, data As IntPtr
+        nitems = 0
+        If w = IntPtr.Zero OrElse XGetWindowProperty(Display, w, XInternAtom(Display, name, False), IntPtr.Zero, New IntPtr(65536), _
+                                                     False, IntPtr.Zero, actualType, format, count, after, data) <> 0 Then Return IntPtr.Zero
+        nitems = CInt(count.ToInt64)
+        Return data
+    End Function
+
     ' Reads a 32-bit property of an X window (a Window or a CARDINAL); Zero when it is not set.
     Private Function XProperty(ByVal w As IntPtr, ByVal name As String) As IntPtr
-        Dim actualType, nitems, after, data As IntPtr
-        Dim format As Integer
-        If w = IntPtr.Zero OrElse XGetWindowProperty(Display, w, XInternAtom(Display, name, False), IntPtr.Zero, New IntPtr(1), _
-                                                     False, IntPtr.Zero, actualType, format, nitems, after, data) <> 0 Then Return IntPtr.Zero
-        Dim value As IntPtr = If(nitems.ToInt64 > 0 AndAlso format = 32, Marshal.ReadIntPtr(data), IntPtr.Zero)
+        Dim nitems, format As Integer
+        Dim data As IntPtr = XGet(w, name, nitems, format)
+        Dim value As IntPtr = If(nitems > 0 AndAlso format = 32, Marshal.ReadIntPtr(data), IntPtr.Zero)
         If data <> IntPtr.Zero Then XFree(data)
         Return value
+    End Function
+
+    ' Reads a text property of an X window (UTF8_STRING or STRING); "" when it is not set.
+    Private Function XText(ByVal w As IntPtr, ByVal name As String) As String
+        Dim nitems, format As Integer
+        Dim data As IntPtr = XGet(w, name, nitems, format)
+        If data = IntPtr.Zero Then Return ""
+        Dim bytes(If(format = 8, nitems, 0) - 1) As Byte
+        Marshal.Copy(data, bytes, 0, bytes.Length)
+        XFree(data)
+        Return System.Text.Encoding.UTF8.GetString(bytes)
     End Function
 
     '--- window procedure and messages ---
@@ -240,13 +269,105 @@ Module API関係
         Dim f As Form = TryCast(Control.FromHandle(hwnd), Form)
         If f IsNot Nothing Then
             f.Activate()
-        Else
-            XRaiseWindow(Display, hwnd)
-            XSetInputFocus(XDisplay, hwnd, 2, IntPtr.Zero)
-            XFlush(XDisplay)
+            Return True
         End If
+        ' Another program's window is activated by the window manager (a _NET_ACTIVE_WINDOW request
+        ' from a pager, source 2); Windows has it in front on return, so this waits for it a while.
+        Dim request As New XClientMessageEvent With {.type = 33, .send_event = 1, .window = hwnd, .format = 32, .l0 = New IntPtr(2),
+                                                     .message_type = XInternAtom(Display, "_NET_ACTIVE_WINDOW", False)}
+        ' SubstructureNotifyMask Or SubstructureRedirectMask
+        XSendEvent(XDisplay, XDefaultRootWindow(XDisplay), False, New IntPtr(&H180000), request)
+        XFlush(XDisplay)
+        Dim limit As Date = Now.AddSeconds(2)
+        Do Until XProperty(XDefaultRootWindow(XDisplay), "_NET_ACTIVE_WINDOW") = hwnd OrElse Now > limit
+            Threading.Thread.Sleep(20)
+        Loop
         Return True
     End Function
+
+    <StructLayout(LayoutKind.Sequential, Size:=192)> Private Structure XClientMessageEvent
+        Public type As Integer
+        Public serial As IntPtr
+        Public send_event As Integer
+        Public display As IntPtr
+        Public window As IntPtr
+        Public message_type As IntPtr
+        Public format As Integer
+        Public l0 As IntPtr
+    End Structure
+
+    '--- other programs' windows and keys, for 自動貼り付け ---
+    ' The process's window among those the window manager lists (_NET_CLIENT_LIST); Zero when it
+    ' has none. This program's own windows carry no _NET_WM_PID, so they are never found.
+    Public Function MainWindowHandle(ByVal p As Process) As IntPtr
+        Dim nitems, format As Integer
+        Dim data As IntPtr = XGet(XDefaultRootWindow(Display), "_NET_CLIENT_LIST", nitems, format)
+        Dim found As IntPtr = IntPtr.Zero
+        For i As Integer = 0 To nitems - 1
+            Dim w As IntPtr = Marshal.ReadIntPtr(data, i * IntPtr.Size)
+            If XProperty(w, "_NET_WM_PID").ToInt32 = p.Id Then
+                found = w
+                Exit For
+            End If
+        Next
+        If data <> IntPtr.Zero Then XFree(data)
+        Return found
+    End Function
+
+    Public Function MainWindowTitle(ByVal p As Process) As String
+        Dim w As IntPtr = MainWindowHandle(p)
+        Dim title As String = XText(w, "_NET_WM_NAME")
+        Return If(title <> "", title, XText(w, "WM_NAME"))
+    End Function
+
+    ' SendKeys.Send for the window in front, through XTest: "^", "+" and "%" hold Control, Shift
+    ' and Alt for the next key, {ENTER} and {TAB} are those keys, any other character its own key.
+    ' A paste on X asks the clipboard's owner, often this program, for the text, so this program
+    ' keeps answering its messages a while before the next keys go, and they keep their order.
+    Public Class SendKeys
+        Private Shared ReadOnly Names As New Dictionary(Of String, String) From {
+            {"^", "Control_L"}, {"+", "Shift_L"}, {"%", "Alt_L"}, {"ENTER", "Return"}, {"TAB", "Tab"}}
+
+        Public Shared Sub Send(ByVal keys As String)
+            Dim held As New List(Of Integer)
+            Dim i As Integer = 0
+            Do While i < keys.Length
+                Dim key As String = keys(i)
+                If key = "{" Then
+                    key = keys.Substring(i + 1, keys.IndexOf("}"c, i + 1) - i - 1)
+                    i += key.Length + 2
+                Else
+                    i += 1
+                End If
+                Dim name As String = Nothing
+                ' A character's keysym is its Latin-1 code.
+                Dim keysym As IntPtr = If(Names.TryGetValue(key, name), XStringToKeysym(name), New IntPtr(AscW(key)))
+                Dim code As Integer = XKeysymToKeycode(Display, keysym)
+                XTestFakeKeyEvent(XDisplay, code, True, IntPtr.Zero)
+                If "^+%".Contains(key) Then
+                    held.Add(code)
+                    Continue Do
+                End If
+                XTestFakeKeyEvent(XDisplay, code, False, IntPtr.Zero)
+                For Each modifier As Integer In held
+                    XTestFakeKeyEvent(XDisplay, modifier, False, IntPtr.Zero)
+                Next
+                held.Clear()
+            Loop
+            XFlush(XDisplay)
+            Dim limit As Date = Now.AddMilliseconds(200)
+            Do While Now < limit
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+        End Sub
+    End Class
+
+    '--- the shell ---
+    ' Opens a document, URL or mailto: address with the desktop's own program for it.
+    Public Sub ShellExecute(ByVal name As String)
+        Process.Start(New ProcessStartInfo("xdg-open", "'" & name.Replace("'", "'\''") & "'") With {.UseShellExecute = False})
+    End Sub
 
     '--- regions ---
     Private Function Keep_Region(ByVal rgn As Region) As Integer
