@@ -28,6 +28,49 @@ Public Class ClipboardTests
     End Sub
 
     <Fact>
+    Public Sub Auto_Paste_Types_The_Clicked_Entry_Into_The_Chosen_Program()
+        Bar.Run(Sub()
+                    New_Menu(Text_Entry("first"), Text_Entry("pasted text"))
+                    ' The target is kept by its process name, so no other xterm may run.
+                    For Each p As Process In Process.GetProcessesByName("xterm")
+                        p.Kill()
+                    Next
+                    Dim out As String = Path.GetTempFileName
+                    Dim target As Process = Nothing
+                    With_Bar(Sub(form)
+                        AppControl.AutoWrite = True
+                        AppControl.SendKey = 1
+                        AppControl.TempMenu = Text_Entry("first")
+                        Dim listed As String() = Nothing
+                        Try
+                            Click(Item(form, 1), 3)
+                            Click(form.TM_AutoTarget)
+                            Assert.True(Wait_Until(Function() Messages.Any(Function(m) m.StartsWith("貼り付け先がありません"))))
+
+                            target = Process.Start("xterm", "-T Target -xrm 'XTerm*VT100.translations: #override Ctrl<Key>V: insert-selection(CLIPBOARD)' -e sh -c 'cat > " & out & "'")
+                            ' The window manager makes the new window active; the bar is brought back to the front.
+                            Assert.True(Wait_Until(Function() GetForegroundWindow().ToString = Shell("xdotool", "search --name ^Target$").Trim))
+                            form.Activate()
+                            Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle AndAlso form.MainMenu.Enabled))
+                            Click(Item(form, 1), 3)
+                            On_Dialog(Sub(f)
+                                          listed = CType(f, Fm_Auto_Write).Cb_Process.Items.Cast(Of String).ToArray
+                                          CType(f, Fm_Auto_Write).Bt_設定.PerformClick()
+                                      End Sub)
+                            Click(form.TM_AutoTarget)
+                            Assert.Equal({"Target"}, listed)
+
+                            Click(Item(form, 2))
+                            Assert.True(Wait_Until(Function() IO.File.ReadAllText(out) = "pasted text" & vbLf))
+                        Finally
+                            AppControl.AutoWrite = False
+                            If target IsNot Nothing Then target.Kill()
+                        End Try
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Auto_Folder_Keeps_The_Set_Number_Of_Copies()
         Bar.Run(Sub()
                     New_Menu()

@@ -24,15 +24,20 @@ Public Class EntryTests
     <Fact>
     Public Sub Clicking_A_URL_Entry_Opens_It_Instead_Of_Copying()
         Bar.Run(Sub()
+                    ' xdg-open hands a URL to the program in $BROWSER: here a script that records it.
+                    Dim opened As String = Path.GetTempFileName
+                    IO.File.WriteAllText(opened & ".sh", "#!/bin/sh" & vbLf & "echo ""$1"" >> " & opened & vbLf)
+                    Shell("chmod", "+x " & opened & ".sh")
+                    Environment.SetEnvironmentVariable("BROWSER", opened & ".sh")
                     New_Menu(Text_Entry("http://example.invalid/page"))
                     With_Bar(Sub(form)
                         Assert.Equal("(U) http://example.invalid/page", Item(form, 1).Text)
                         Assert.Equal(ClipColorControl.Url, Item(form, 1).BackColor)
                         Copy_Outside("before")
                         Click(Item(form, 1))
-                        ' Process.Start got the address; Mono here has no URL handler, and Do_Ope says so.
-                        Assert.True(Wait_Until(Function() Messages.Any(Function(m) m.EndsWith(" 動作"))))
+                        Assert.True(Wait_Until(Function() IO.File.ReadAllText(opened) = "http://example.invalid/page" & vbLf))
                         Assert.Equal("before", Shell("xsel", "-b -o"))
+                        Assert.Empty(Messages)
                     End Sub)
                 End Sub)
     End Sub
@@ -56,6 +61,74 @@ Public Class EntryTests
                         Click(form.TM_Nmchg)
                         Assert.True(Wait_Until(Function() Item(form, 2, 2).Text = "renamed"))
                         Assert.Equal({"inner2", "folder", "inner1", "renamed"}, File_Texts(file))
+                        Assert.Empty(Messages)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Edits_Chosen_On_A_Top_Level_Folder_Leave_No_Drop_Down_Open_Behind()
+        Bar.Run(Sub()
+                    Dim file As String = New_Menu(Folder_Entry("folder", Text_Entry("inner1")), Text_Entry("last"))
+                    With_Bar(Sub(form)
+                        AppControl.TempMenu = Text_Entry("copied")
+                        For Each name As String In {"one", "two"}
+                            Click(Item(form, 1), 3)
+                            Assert.True(form.ContMenu.Visible)
+                            ' The edit rebuilds the bar's items; a drop-down left open on the old one took the bar down.
+                            Assert.False(CType(Item(form, 1), ToolStripMenuItem).DropDown.Visible)
+                            On_Dialog(Sub(f)
+                                          CType(f, DataForm).TB_項目.Text = name
+                                          CType(f, DataForm).Bt_登録.PerformClick()
+                                      End Sub)
+                            Click(form.TM_Nmchg)
+                            Assert.True(Wait_Until(Function() Item(form, 1).Text = name))
+                        Next
+                        Click(Item(form, 1))
+                        Click(Item(form, 1, 1))
+                        Assert.Equal("inner1", Shell("xsel", "-b -o"))
+                        Assert.Equal({"two", "inner1", "last"}, File_Texts(file))
+                        Assert.Empty(Messages)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Entry_Form_Offers_The_Entry_Name_To_Rename_And_Move_Down_And_The_Copy_To_Register()
+        Bar.Run(Sub()
+                    New_Menu(Text_Entry("Alpha"), Text_Entry("Bravo"))
+                    With_Bar(Sub(form)
+                        AppControl.TempMenu = Text_Entry("zeta six")
+                        Dim offered As New List(Of String)
+                        For Each command As ToolStripItem In {form.TM_Nmchg, form.TM_DMove, form.TM_Ent}
+                            Click(Item(form, 2), 3)
+                            On_Dialog(Sub(f)
+                                          offered.Add(CType(f, DataForm).TB_項目.Text)
+                                          CType(f, DataForm).Bt_中止.PerformClick()
+                                      End Sub)
+                            Click(command)
+                        Next
+                        Assert.Equal({"Bravo", "Bravo", "zeta six"}, offered)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Level_Register_Ends_A_Row_At_Each_Line_End()
+        Bar.Run(Sub()
+                    New_Menu(Folder_Entry("folder", Text_Entry("inner1")))
+                    With_Bar(Sub(form)
+                        ' Text copied in X programs ends its lines with LF alone.
+                        AppControl.TempMenu = Text_Entry("Fruits" & vbTab & "Apple" & vbLf & vbTab & "Banana" & vbLf & "Veg" & vbTab & "Carrot")
+                        Click(Item(form, 1))
+                        Click(Item(form, 1, 1), 3)
+                        Click(form.TM_Level_Ent)
+                        Assert.True(Wait_Until(Function() CType(Item(form, 1), ToolStripMenuItem).DropDownItems.Count = 3))
+                        Dim children As Func(Of Integer, String()) =
+                            Function(i) CType(Item(form, 1, i), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).Select(Function(c) c.Text).ToArray
+                        Assert.Equal({"inner1", "Fruits", "Veg"}, CType(Item(form, 1), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).Select(Function(c) c.Text).ToArray)
+                        Assert.Equal({"Apple", "Banana"}, children(2))
+                        Assert.Equal({"Carrot"}, children(3))
                         Assert.Empty(Messages)
                     End Sub)
                 End Sub)

@@ -50,6 +50,23 @@ Public Class PathTests
     End Sub
 
     <Fact>
+    Public Sub Menu_Without_Pictures_Is_Saved_With_Its_Image_Folder()
+        Bar.Run(Sub()
+                    Dim file As String = New_Menu(Text_Entry("kept"))
+                    With_Bar(Sub(form)
+                        Dim saved As String = Path.GetDirectoryName(Path.GetDirectoryName(file)) & "/save/sub1"
+                        Directory.CreateDirectory(saved)
+                        File_Menu(form, form.Save_Menu, saved)
+                        Assert.True(Wait_Until(Function() IO.File.Exists(saved & "/sub1.pkTr")))
+                        Assert.True(Directory.Exists(saved & "/Image"))
+                        Assert.Equal(saved & "\sub1.pkTr", AppControl.UseMenuFile)
+                        Assert.Equal({"kept"}, File_Texts(saved & "/sub1.pkTr"))
+                        Assert.Empty(Messages)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Added_Menu_Is_Named_After_Its_Folder_And_Its_Pictures_Come_From_There()
         Bar.Run(Sub()
                     Dim added As String = New_Menu(Text_Entry("a1"))
