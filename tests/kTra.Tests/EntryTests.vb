@@ -84,6 +84,7 @@ Public Class EntryTests
                             Click(form.TM_Nmchg)
                             Assert.True(Wait_Until(Function() Item(form, 1).Text = name))
                         Next
+                        Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle AndAlso form.MainMenu.Enabled))
                         Click(Item(form, 1))
                         Click(Item(form, 1, 1))
                         Assert.Equal("inner1", Shell("xsel", "-b -o"))
