@@ -285,6 +285,8 @@ Partial Public Class MainForm
                 ' The Y position is offset by the average item height. Example: 426 / 24 items =
                 ' 17.75, which rounds to 18 when stored.
                 yp.Y = e.Y + ContMenu.Size.Height / ContMenu.Items.Count
+                ' Mono opens the drop-down on any button; left open, it covers the dialog chosen next.
+                F_Menu.HideDropDown()
                 ContMenu.Show(PointToScreen(yp))
                 Cont_Menu_Ctrl()
             Catch ymessage As Exception

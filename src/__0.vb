@@ -378,7 +378,8 @@ Module 関数0
             Dim EntIdx As Integer
 
             Try
-                ClpCheck = Clipboard.GetDataObject
+                ' An empty clipboard gives Nothing under Mono; it is read as data with no formats.
+                ClpCheck = If(Clipboard.GetDataObject, New DataObject)
                 DataFormatsList = ClpCheck.GetFormats(False)
 
                 TexExist = Tex_Data_Exist(DataFormatsList)

@@ -229,6 +229,13 @@ Friend Module Bar
                    End Function, 5000)
     End Sub
 
+    ' Ends the other program's window that Other_Program_Front started, and no other process.
+    Friend Sub Other_Program_End()
+        If Other Is Nothing OrElse Other.HasExited Then Return
+        Other.Kill()
+        Other.WaitForExit()
+    End Sub
+
     Friend Sub Copy_Outside(ByVal text As String)
         Shell("xsel", "-b -i", text)
     End Sub

@@ -31,11 +31,16 @@ Public Class ClipboardTests
     Public Sub Auto_Paste_Types_The_Clicked_Entry_Into_The_Chosen_Program()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("first"), Text_Entry("pasted text"))
-                    ' The target is kept by its process name, so no other xterm may run.
-                    For Each p As Process In Process.GetProcessesByName("xterm")
-                        p.Kill()
-                    Next
-                    Dim out As String = Path.GetTempFileName
+                    ' The target is kept by its process name, so the xterm runs as a copy under a name
+                    ' of its own; the other program is ended, so that the bar alone has a window.
+                    Other_Program_End()
+                    Dim folder As String = Path.Combine(Path.GetTempPath, "ktra-" & Guid.NewGuid.ToString("N"))
+                    Directory.CreateDirectory(folder)
+                    Dim xterm As String = folder & "/target-" & Path.GetFileName(folder)
+                    IO.File.Copy(Shell("which", "xterm").Trim, xterm)
+                    Shell("chmod", "+x " & xterm)
+                    Dim out As String = folder & "/out"
+                    IO.File.WriteAllText(out, "")
                     Dim target As Process = Nothing
                     With_Bar(Sub(form)
                         AppControl.AutoWrite = True
@@ -47,7 +52,7 @@ Public Class ClipboardTests
                             Click(form.TM_AutoTarget)
                             Assert.True(Wait_Until(Function() Messages.Any(Function(m) m.StartsWith("貼り付け先がありません"))))
 
-                            target = Process.Start("xterm", "-T Target -xrm 'XTerm*VT100.translations: #override Ctrl<Key>V: insert-selection(CLIPBOARD)' -e sh -c 'cat > " & out & "'")
+                            target = Process.Start(xterm, "-T Target -xrm 'XTerm*VT100.translations: #override Ctrl<Key>V: insert-selection(CLIPBOARD)' -e sh -c 'cat > " & out & "'")
                             ' The window manager makes the new window active; the bar is brought back to the front.
                             Assert.True(Wait_Until(Function() GetForegroundWindow().ToString = Shell("xdotool", "search --name ^Target$").Trim))
                             form.Activate()

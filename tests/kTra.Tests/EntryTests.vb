@@ -136,6 +136,24 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Public Sub Right_Click_With_An_Empty_Clipboard_Offers_The_Empty_Entry_Alone()
+        Bar.Run(Sub()
+                    New_Menu()
+                    With_Bar(Sub(form)
+                        AppControl.TempMenu = New 設定.Menu
+                        Shell("xsel", "-b -c")
+                        Click(Item(form, 0), 3)
+                        Assert.True(form.ContMenu.Visible)
+                        ' A drop-down left open covered the entry form that 空項目の登録 shows.
+                        Assert.False(form.F_Menu.DropDown.Visible)
+                        Assert.False(form.TM_Ent.Enabled)
+                        Assert.True(form.TM_Empty_Ent.Enabled)
+                        Assert.Empty(Messages)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Register_After_A_Right_Click_Adds_The_Copy_After_That_Entry()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("first"), Text_Entry("last"))
