@@ -60,7 +60,7 @@ Public Class Fm_Auto_Write
             UsePconly = System.Diagnostics.Process.GetProcessesByName(PreProName)
             If (Not UsePconly Is Nothing) AndAlso UsePconly.Length > 0 Then
                 Dim Wcl As String = UsePconly(0).ProcessName
-                ' If the saved process has no listed window, the combo box keeps no selection.
+                ' If the saved process has no listed window, the first item is selected.
                 For i As Integer = 0 To ProcessTBL.Length - 1
                     If Wcl = ProcessTBL(i) Then
                         Cb_Process.SelectedIndex = i
@@ -68,6 +68,7 @@ Public Class Fm_Auto_Write
                         Exit For
                     End If
                 Next
+                If Cb_Process.SelectedIndex < 0 Then Cb_Process.SelectedIndex = 0
             Else
                 Cb_Process.SelectedIndex = 0
                 Cb_Process.Text = CStr(Cb_Process.Items(0))

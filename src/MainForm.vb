@@ -25,6 +25,7 @@ Partial Public Class MainForm
     ''' code still calls it through the pointer that SubClass passes on.
     ''' </summary>
     Private ClipGetDelegate As SubClassProcDelegate = New SubClassProcDelegate(AddressOf WindowProc_ClipGet)
+    Private P_hwndNextViewer As Integer    '次のクリップボードビューア
     Private ChangeTimer As Timer
     Private ClipTimer As Timer
     Private CapTimer As Timer
@@ -215,7 +216,7 @@ Partial Public Class MainForm
 
             ' Joins the clipboard viewer chain, so copies made elsewhere send WM_DRAWCLIPBOARD to
             ' this window.
-            P_hwndNext = SetClipboardViewer(CInt(Handle))
+            P_hwndNextViewer = SetClipboardViewer(CInt(Handle))
             SubClass(CInt(Handle))
 
             MainMenu.ShowItemToolTips = True
@@ -244,7 +245,7 @@ Partial Public Class MainForm
 
     Private Sub End_Ope(ByVal ope As MenuOperation)
         Try
-            ChangeClipboardChain(CInt(Handle), P_hwndNext)
+            ChangeClipboardChain(CInt(Handle), P_hwndNextViewer)
             UnSubClass(CInt(Handle))
             ' NG comes only from cancelling the first-run folder choice. The app then exits
             ' without saving images or the menu file.
@@ -1013,7 +1014,7 @@ Partial Public Class MainForm
         K_Set.ShowDialog()
         ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
         Enabled = True
-        TopMost = True
+        TopMost = AppControl.TopMost
     End Sub
 
     Private Sub Help_Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Help_Menu.Click
@@ -1063,7 +1064,7 @@ Partial Public Class MainForm
             Location = P_IN_Area(scb, mctr, AppControl.BallSize.X)
 
             Dim ret As Integer = SetWindowRgn(CInt(Handle), yrgn, True)
-            ret = DeleteObject(yrgn)
+            If ret = 0 Then ret = DeleteObject(yrgn)
         Catch ymessage As Exception
             MsgBox(ymessage.Message & " Form_to_Ball")
         End Try
@@ -1095,7 +1096,7 @@ Partial Public Class MainForm
 
             Dim yrgn As Integer = CreateRectRgn(0, 0, FormBoundsSize.Width, FormBoundsSize.Height)
             Dim ret As Integer = SetWindowRgn(CInt(Handle), yrgn, True)
-            ret = DeleteObject(yrgn)
+            If ret = 0 Then ret = DeleteObject(yrgn)
             Menu_Body_ReWrite(Me)
         Catch ymessage As Exception
             MsgBox(ymessage.Message & " Ball_to_Form")
@@ -1211,19 +1212,21 @@ Partial Public Class MainForm
                         'イベントが発生したここのプロセスIDを取得し、それからプロセスのインスタンスを取得
                         'イベントが連続して多重発生する場合があり、その確認も含めて取得する
                         GetWindowThreadProcessId(yHwnd, yPID)
-                        Dim p As Process = Process.GetProcessById(yPID)
+                        Using p As Process = Process.GetProcessById(yPID)
 
-                        '発生ﾌﾟﾛｾｽが存在しない場合、クリップボード処理なし
-                        If p.HasExited Then
-                            GoTo EndX
-                        End If
+                            '発生ﾌﾟﾛｾｽが存在しない場合、クリップボード処理なし
+                            If p.HasExited Then
+                                GoTo EndX
+                            End If
 
-                        'アクティブウインドウが自プロセスなら、クリップボード処理なし
-                        Dim p2 As Process = Process.GetCurrentProcess
-                        ' The same rule applies to any window of this process, such as DataForm.
-                        If p.Id = p2.Id Then
-                            GoTo EndX
-                        End If
+                            'アクティブウインドウが自プロセスなら、クリップボード処理なし
+                            Using p2 As Process = Process.GetCurrentProcess
+                                ' The same rule applies to any window of this process, such as DataForm.
+                                If p.Id = p2.Id Then
+                                    GoTo EndX
+                                End If
+                            End Using
+                        End Using
 
                         ' Exit Select lands at EndX, just like GoTo EndX, so both flags are
                         ' cleared.
@@ -1350,6 +1353,9 @@ EndX:
             AppControl.ClipChkFlg = False
             AppControl.ClipDoingFlg = False
         Catch ymessage As Exception
+            ' A failed capture clears the flags too, so the next copy is taken.
+            AppControl.ClipChkFlg = False
+            AppControl.ClipDoingFlg = False
         End Try
 
 EndW:

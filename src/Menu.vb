@@ -52,20 +52,32 @@ Partial Module 設定
             Dim dMenu As Menu = CType(Me.Clone(), Menu)
             Dim ip, ix, i As Integer
             If Not Me.DtFmTbl Is Nothing Then
+                dMenu.DtFmTbl = CType(Me.DtFmTbl.Clone(), String())
                 For ip = 0 To Me.DtFmTbl.Length - 1
                     dMenu.DtFmTbl(ip) = CStr(Me.DtFmTbl(ip).Clone())
                 Next
             End If
             If Not Me.DataTbl Is Nothing Then
+                dMenu.DataTbl = CType(Me.DataTbl.Clone(), Object())
                 For ix = 0 To Me.DataTbl.Length - 1
-                    If Not Me.DataTbl(ix) Is Nothing Then
-                        dMenu.DataTbl(ix) = Me.DataTbl(ix).Clone()
+                    If TypeOf Me.DataTbl(ix) Is ICloneable Then
+                        dMenu.DataTbl(ix) = CType(Me.DataTbl(ix), ICloneable).Clone()
                     End If
                 Next
             End If
             If Not Me.FileNmTbl Is Nothing Then
+                dMenu.FileNmTbl = CType(Me.FileNmTbl.Clone(), Boolean())
                 For i = 0 To Me.FileNmTbl.Length - 1
                     dMenu.FileNmTbl(i) = Me.FileNmTbl(i)
+                Next
+            End If
+            If Not Me.workString Is Nothing Then
+                dMenu.workString = CType(Me.workString.Clone(), String())
+            End If
+            If Not Me.TMenu Is Nothing Then
+                dMenu.TMenu = CType(Me.TMenu.Clone(), Menu())
+                For i = 0 To Me.TMenu.Length - 1
+                    dMenu.TMenu(i) = Me.TMenu(i).DeepCopy()
                 Next
             End If
 

@@ -31,7 +31,7 @@ Module MenuDirectProcessor
                 ChgMenu.TMenu(ID_NUM) = OutMenu
                 ' Every node gets an unused slot 0, because children are always counted from 1.
                 ReDim Preserve ChgMenu.TMenu(ID_NUM).TMenu(0)
-                ChgMenu.ID = ID_NUM
+                ChgMenu.TMenu(ID_NUM).ID = ID_NUM
             Else
                 FMenu_Make(ChgMenu.TMenu(ID_NUM), OutMenu, idx, id + 1)
             End If
@@ -389,7 +389,7 @@ Module MenuDirectProcessor
                         設定.FMenu.workString(Int32.Parse(InMenu.Idx)) = iBmp.Size.Width.ToString & "×" & iBmp.Size.Height.ToString & " (" & File_Size & " KB)"
                         iBmp.Dispose()
                     Catch ex As Exception
-
+                        MsgBox(ex.Message & " Save_Dib")
                     End Try
 
                 Case DataFormats.Bitmap
@@ -625,8 +625,8 @@ Module MenuDirectProcessor
             hRgn = API関係.CreateRectRgn(0, 0, K_Form.Bounds.Size.Width, K_Form.Bounds.Size.Height)
             '丸めを設定
             iReturn = API関係.SetWindowRgn(CInt(K_Form.Handle), hRgn, True)
-            '丸めのオブジェクトを削除
-            iReturn = API関係.DeleteObject(hRgn)
+            '丸めのオブジェクトを削除 (設定できた領域はウィンドウのもの)
+            If iReturn = 0 Then iReturn = API関係.DeleteObject(hRgn)
         Catch ex As Exception
             MsgBox(ex.Message & " Make_Menu_From_FMenu")
             Exit Sub

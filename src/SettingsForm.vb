@@ -54,9 +54,14 @@ Public Class SettingsForm
                 Exit Sub
             End If
 
-            ' Only the lower bound is checked here. AppControl.AutoClipMax is checked only when
-            ' Enter is pressed in TB_取得数.
+            ' Both bounds are checked here too, as on Enter in TB_取得数.
             AutoClipNo = Integer.Parse(TB_取得数.Text)
+            If AutoClipNo > AppControl.AutoClipMax Then
+                MsgBox(MsgTbl.InputMaxError)
+                TB_取得数.Select()
+                TB_取得数.SelectAll()
+                Exit Sub
+            End If
             If AutoClipNo < 1 Then
                 MsgBox(MsgTbl.InputError)
                 TB_取得数.Select()
@@ -557,7 +562,12 @@ Public Class SettingsForm
             TB_取得数.SelectAll()
             Exit Sub
         End Try
-        ' AutoClipMax is not tested on focus loss, only on Enter.
+        If TmpNo > AppControl.AutoClipMax Then
+            MsgBox(MsgTbl.InputMaxError)
+            TB_取得数.Select()
+            TB_取得数.SelectAll()
+            Exit Sub
+        End If
         If TmpNo < 1 Then
             MsgBox(MsgTbl.InputError)
             TB_取得数.Select()

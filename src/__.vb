@@ -166,6 +166,9 @@ Module 設定
             ExistNo = -999
             Idx = -999
             ReDim Info(UnDoNo - 1)
+            For i As Integer = 0 To UnDoNo - 1
+                Info(i) = i
+            Next
             ReDim UnDoStream(UnDoNo - 1)
         End Sub
     End Structure
@@ -297,6 +300,17 @@ Module 設定
         Try
 
             Dim Strs() As String = My.Settings.kTraCtrl.Split(CChar(","))
+            ' The menu file path (first) and the joining symbol (last) may hold commas; the twelve
+            ' fields between them never do, so the path ends where their shape begins.
+            Dim PathParts As Integer = 1
+            Do While PathParts < Strs.Length - 13 AndAlso
+                Not String.Join(",", Strs, PathParts, 12) Like "[01],#*,#*,[01],[01],[01],#*,#*,#*,[01],#*,[01]"
+                PathParts += 1
+            Loop
+            If Strs.Length > 14 Then
+                Strs = {String.Join(",", Strs, 0, PathParts)}.Concat(Strs.Skip(PathParts).Take(12)).Concat(
+                    {String.Join(",", Strs, PathParts + 12, Strs.Length - PathParts - 12)}).ToArray
+            End If
             If Strs.Length = 14 Then
                 AppControl.UseMenuFile = Strs(0)
                 AppControl.AutoClip = String_Bool(Strs(1))
@@ -402,11 +416,17 @@ Module 設定
             Call OutMenu_Clean(OutMenu(0), AppControl.UseMenuFile)
 
             B_Formatter = New BinaryFormatter()
+            ' The menu is serialized in memory first, so a failure leaves the file as it was.
+            Dim M_Memory As New MemoryStream
+            Try
+                B_Formatter.Serialize(M_Memory, OutMenu)
+            Finally
+                Menu_Ctrl_Set(FMenu, D_Menu)
+            End Try
             M_Stream = New FileStream(FileName, FileMode.Create)
-            B_Formatter.Serialize(M_Stream, OutMenu)
+            M_Memory.WriteTo(M_Stream)
             M_Stream.Close()
             M_Stream.Dispose()
-            Menu_Ctrl_Set(FMenu, D_Menu)
             AppControl.UseMenuFile = FileName
             Ctrl_File_Write(AppControl)
         Catch ex As Exception
@@ -424,11 +444,12 @@ Module 設定
             Dim B_Formatter As BinaryFormatter
             Dim In_Menu() As Menu
             B_Formatter = New BinaryFormatter()
+            B_Formatter.Binder = New Menu_File_Binder
             In_Menu = Nothing
             M_Stream = New FileStream(FileName, FileMode.Open)
-            In_Menu = CType(B_Formatter.Deserialize(M_Stream), Menu())
-
-            M_Stream.Close()
+            Using M_Stream
+                In_Menu = CType(B_Formatter.Deserialize(M_Stream), Menu())
+            End Using
             FMenu = Nothing
             FMenu = Nothing
             Call FMenu_from_GetFileData(FMenu, In_Menu)
@@ -450,11 +471,12 @@ Module 設定
                 Exit Sub
             End If
             Dim B_Formatter As New BinaryFormatter()
+            B_Formatter.Binder = New Menu_File_Binder
             Dim In_Menu() As Menu = Nothing
-            Dim M_Stream As New FileStream(FileName, FileMode.Open)
-            In_Menu = CType(B_Formatter.Deserialize(M_Stream), Menu())
-            M_Stream.Dispose()
-            If In_Menu Is Nothing Or In_Menu.Length = 1 Then
+            Using M_Stream As New FileStream(FileName, FileMode.Open)
+                In_Menu = CType(B_Formatter.Deserialize(M_Stream), Menu())
+            End Using
+            If In_Menu Is Nothing OrElse In_Menu.Length = 1 Then
                 MsgBox(MsgTbl.ZeroData)
                 Exit Sub
             End If
@@ -512,6 +534,9 @@ Module 設定
             ' IO.BinaryReaderからバイト配列
             bytBuffer = imagData.ReadBytes( _
                                      CType(imagStream.Length, Integer))
+            imagData.Close()
+            imagStream.Close()
+            imagStream.Dispose()
             ' MemoryStreamにバイト配列を渡す
             Dim imagMemoryStream As System.IO.MemoryStream
             imagMemoryStream = New System.IO.MemoryStream(bytBuffer)
@@ -525,11 +550,9 @@ Module 設定
             workString = img.Size.Width.ToString & "×" & _
                          img.Size.Height.ToString & _
                          " (" & Kb & " KB)"
+            img.Dispose()
             imagMemoryStream.Close()
             imagMemoryStream.Dispose()
-            imagData.Close()
-            imagStream.Close()
-            imagStream.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message & " Get_Bitmap")
         End Try
@@ -538,11 +561,12 @@ Module 設定
     Public Sub Get_Dib(ByVal filename As String, ByRef DataTbl As Object, ByRef workString As String)
         Try
             Dim B_Formatter As New BinaryFormatter()
+            B_Formatter.Binder = New Menu_File_Binder
             Dim M_Stream As New FileStream(filename, FileMode.Open)
             Dim mem As System.IO.MemoryStream
-            mem = CType(B_Formatter.Deserialize(M_Stream), System.IO.MemoryStream)
-            M_Stream.Close()
-            M_Stream.Dispose()
+            Using M_Stream
+                mem = CType(B_Formatter.Deserialize(M_Stream), System.IO.MemoryStream)
+            End Using
 
             Dim finfo As New System.IO.FileInfo(filename)
             Dim Kb As String = Math.Round(finfo.Length / 1024 + 0.5, 0).ToString("#,##0")
@@ -552,8 +576,7 @@ Module 設定
             workString = img.Size.Width.ToString & "×" & _
                          img.Size.Height.ToString & _
                          " (" & Kb & " KB)"
-            M_Stream.Close()
-            M_Stream.Dispose()
+            img.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message & " Get_Dib")
         End Try

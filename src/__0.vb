@@ -22,13 +22,19 @@ Module 関数0
         'バッファの取得 
         Dim buf As Byte() = dib.ToArray
 
-        ' The first four bytes of the DIB are read as an Int32 and used below as the distance from
-        ' the end of the file header to the pixel data.
+        ' The pixel data follows the info header (its size is the first Int32), the colour table
+        ' (biClrUsed entries, or 2^biBitCount when that is 0 and the depth is 8 bits or less) and,
+        ' for BI_BITFIELDS with a 40-byte header, three colour masks.
         Dim palettesize As Integer = BitConverter.ToInt32(buf, 0)
+        Dim bitCount As Integer = BitConverter.ToInt16(buf, 14)
+        Dim colors As Integer = BitConverter.ToInt32(buf, 32)
+        If colors = 0 AndAlso bitCount <= 8 Then colors = 1 << bitCount
+        If palettesize = 40 AndAlso BitConverter.ToInt32(buf, 16) = 3 Then palettesize += 12
+        palettesize += colors * 4
         'ファイルサイズチェック
         Dim dataSize As Integer = buf.Length - palettesize
-        ' For example, a 1,000-byte DIB whose first Int32 is 40 gives a 1,014-byte file whose
-        ' pixel data starts at offset 54.
+        ' For example, a 1,000-byte 24-bit DIB with a 40-byte header gives a 1,014-byte file whose
+        ' pixel data starts at offset 54; an 8-bit one with 256 colours starts at 1,078.
         Dim bmpSize As Integer
 
         'ヘッダの大きさの合計
@@ -712,7 +718,7 @@ Module 関数0
                                 .TMenu(Ct1).workString(0) = FileName
                                 .TMenu(Ct1).AddOffset = .AddOffset
                                 ' A child with entries of its own becomes a Menu item.
-                                If .TMenu(Ct1).TMenu IsNot Nothing And
+                                If .TMenu(Ct1).TMenu IsNot Nothing AndAlso
                                     .TMenu(Ct1).TMenu.Length > 1 Then
                                     .TMenu(Ct1).DataAtbt = SvFormat.Menu
 
@@ -834,6 +840,14 @@ Module 関数0
                 End If
                 AddImage.Append(WorkFmString)
 
+            Else
+                ' An image already queued gives this entry the slot it was given there.
+                For Each Pair As String In OpeStream.ToString.Split(",").Skip(1)
+                    If Pair.Split("-")(0) = EntMenuData.IMageFile Then
+                        EntMenuData.IMageFile = Pair.Split("-")(1)
+                        Exit For
+                    End If
+                Next
             End If
 
 
@@ -1024,7 +1038,7 @@ Module 関数0
             End If
 
             For Ct0 As Integer = 1 To InMenu.TMenu.Length - 1
-                If InMenu.TMenu(Ct0).TMenu IsNot Nothing And
+                If InMenu.TMenu(Ct0).TMenu IsNot Nothing AndAlso
                     InMenu.TMenu(Ct0).TMenu.Length = 1 Then
                     ' The first leaf with a matching index ends the search at this level. If it
                     ' holds no picture format, ope is left unchanged.
@@ -1205,10 +1219,10 @@ Module 関数0
             End If
 
             For Ct0 As Integer = 1 To InMenu.TMenu.Length - 1
-                If InMenu.TMenu(Ct0).DataAtbt = SvFormat.BMap And
-                    InMenu.TMenu(Ct0).TMenu.Length = 1 Then
+                If InMenu.TMenu(Ct0).DataAtbt = SvFormat.BMap AndAlso
+                    (InMenu.TMenu(Ct0).TMenu Is Nothing OrElse InMenu.TMenu(Ct0).TMenu.Length = 1) Then
                     ImFilLst.Append(InMenu.TMenu(Ct0).IMageFile & ",")
-                ElseIf InMenu.TMenu(Ct0).TMenu IsNot Nothing And
+                ElseIf InMenu.TMenu(Ct0).TMenu IsNot Nothing AndAlso
                     InMenu.TMenu(Ct0).TMenu.Length > 1 Then
                     Image_Exist_Check(InMenu.TMenu(Ct0),
                                       ImFilLst)
@@ -1469,14 +1483,14 @@ Module 関数0
 
             Else
                 ' Top starts the history afresh at position 0. Setting ExistNo to Idx+1 drops any
-                ' redo snapshots beyond the new one.
+                ' redo snapshots beyond the new one. Info keeps each position's own stream slot,
+                ' which no earlier position uses even after a rotation.
                 If Ope = OperationScope.Top Then
                     Ctrl.Idx = 0
                 Else
                     Ctrl.Idx += 1
                 End If
                 Ctrl.ExistNo = Ctrl.Idx + 1
-                Ctrl.Info(Ctrl.Idx) = Ctrl.ExistNo - 1
             End If
 
             Ctrl.UnDoStream(Ctrl.Info(Ctrl.Idx)) = New System.IO.MemoryStream

@@ -10,10 +10,10 @@ Partial Module 設定
             kTra = "けっとら"
 
             Dim s As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-            Dim exeDir As String = s.Replace(設定.AppControl.ExeName, "")
+            Dim exeDir As String = s.Substring(0, s.Length - System.IO.Path.GetFileName(s).Length)
             SysCtrlFileName = exeDir & 設定.AppControl.kFilename
 
-            Dim kTraName As String = s.Replace(ExeName, "")
+            Dim kTraName As String = exeDir
 
             HomePage = "http://www.vendor.example/"
 

@@ -404,6 +404,9 @@ Module API関係
         Next
         XFlush(XDisplay)
         If bRedraw Then c.Invalidate()
+        ' The window owns the region now: the caller does not delete it.
+        Regions(hRgn).Dispose()
+        Regions.Remove(hRgn)
         Return 1
     End Function
 
