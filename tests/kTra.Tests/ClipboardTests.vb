@@ -23,6 +23,22 @@ Public Class ClipboardTests
                         Assert.Equal({"beta", "alpha" & vbLf & "second li"}, Auto_Entries)
                         Assert.Equal({MsgTbl.Auto, "beta", "alpha" & vbLf & "second li", "mine"}, File_Texts(file))
                         Assert.Empty(Messages)
+
+                        ' A copy whose program is gone before it is looked up is passed over, and the
+                        ' next copy is taken all the same.
+                        Dim window As String = Shell("xdotool", "getactivewindow").Trim
+                        Dim pid As String = Shell("xprop", "-id " & window & " _NET_WM_PID").Split("="c)(1).Trim
+                        Dim gone As Process = Process.Start("true")
+                        gone.WaitForExit()
+                        Shell("xprop", "-id " & window & " -f _NET_WM_PID 32c -set _NET_WM_PID " & gone.Id)
+                        Try
+                            Copy_Outside("gamma")
+                            Pump(1000)
+                        Finally
+                            Shell("xprop", "-id " & window & " -f _NET_WM_PID 32c -set _NET_WM_PID " & pid)
+                        End Try
+                        Copy_Outside("delta")
+                        Assert.True(Wait_Until(Function() Auto_Entries.FirstOrDefault = "delta"))
                     End Sub)
                 End Sub)
     End Sub
@@ -65,8 +81,29 @@ Public Class ClipboardTests
                             Click(form.TM_AutoTarget)
                             Assert.Equal({"Target"}, listed)
 
+                            ' A kept target that runs with no window gives way to the first one listed.
+                            Dim kept As String = PreProName
+                            PreProName = Process.GetCurrentProcess.ProcessName
+                            Click(Item(form, 1), 3)
+                            On_Dialog(Sub(f)
+                                          CType(f, Fm_Auto_Write).Bt_設定.PerformClick()
+                                          f.Hide()
+                                      End Sub)
+                            Click(form.TM_AutoTarget)
+                            Assert.Equal(kept, PreProName)
+                            Assert.True(AppControl.AutoClip)
+
                             Click(Item(form, 2))
                             Assert.True(Wait_Until(Function() IO.File.ReadAllText(out) = "pasted text" & vbLf))
+                            ' タブ sends the Tab key alone after the paste, and the user ends the line. The
+                            ' paste was a copy in the program in front, so 自動保存 now stands first.
+                            AppControl.SendKey = 2
+                            form.Activate()
+                            Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle AndAlso form.MainMenu.Enabled))
+                            Click(form.MainMenu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "first"), settle:=1000)
+                            Shell("xdotool", "key Return")
+                            Assert.True(Wait_Until(Function() IO.File.ReadAllText(out).Length > 12))
+                            Assert.Equal("pasted text" & vbLf & "first" & vbTab & vbLf, IO.File.ReadAllText(out))
                         Finally
                             AppControl.AutoWrite = False
                             If target IsNot Nothing Then target.Kill()

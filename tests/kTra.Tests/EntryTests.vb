@@ -154,6 +154,34 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Public Sub Undo_After_The_History_Came_Round_Gives_Back_The_Menu_Before_The_Last_Edit()
+        Bar.Run(Sub()
+                    New_Menu(Text_Entry("a"))
+                    With_Bar(Sub(form)
+                        Dim edit As Action(Of String) = Sub(text)
+                                                            FMenu.TMenu = FMenu.TMenu.Concat({Text_Entry(text)}).ToArray
+                                                            UnDo_Ent(FMenu, UnDoInfo, OperationScope.All)
+                                                        End Sub
+                        Dim undo As Action = Sub()
+                                                 Click(form.F_Menu)
+                                                 Click(form.UnDo_Menu)
+                                             End Sub
+                        ' Six snapshots in a history of five: the oldest slot is taken again.
+                        For Each text As String In {"b", "c", "d", "e", "f"}
+                            edit(text)
+                        Next
+                        undo()
+                        edit("g")
+                        undo()
+                        Assert.Equal({"ファイル", "a", "b", "c", "d", "e"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+                        undo()
+                        Assert.Equal({"ファイル", "a", "b", "c", "d"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+                        Assert.Empty(Messages)
+                    End Sub)
+                End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Register_After_A_Right_Click_Adds_The_Copy_After_That_Entry()
         Bar.Run(Sub()
                     New_Menu(Text_Entry("first"), Text_Entry("last"))

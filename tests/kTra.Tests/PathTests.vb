@@ -21,6 +21,8 @@ Public Class PathTests
                     Dim file As String = New_Menu(Text_Entry("kept"))
                     Dib_Entry(file, "pic", 7)
                     With_Bar(Sub(form)
+                        ' The 8-bit picture's pixels start after its colour table: its thumbnail is red.
+                        Assert.Equal(Color.Red.ToArgb, CType(FMenu.DataTbl(0), Bitmap).GetPixel(8, 8).ToArgb)
                         Dim root As String = Path.GetDirectoryName(Path.GetDirectoryName(file))
                         Dim saved As String = root & "/a/b/menu2"
                         Directory.CreateDirectory(saved)
@@ -71,6 +73,7 @@ Public Class PathTests
         Bar.Run(Sub()
                     Dim added As String = New_Menu(Text_Entry("a1"))
                     Dib_Entry(added, "pic", 7)
+                    Dib_Entry(added, "pic2", 7)
                     New_Menu(Text_Entry("b1"))
                     With_Bar(Sub(form)
                         File_Menu(form, form.Add_Menu, Path.GetDirectoryName(added))
@@ -94,6 +97,20 @@ Public Class PathTests
                         Click(form.Add_Menu)
                         Assert.True(Wait_Until(Function() description IsNot Nothing))
                         Assert.EndsWith("使用中　：　menu1 , menu1", description)
+                        Assert.Empty(Messages)
+
+                        ' A copy of the added menu registered in the menu in use takes the picture
+                        ' into a slot of its own once, and both entries that show it point there.
+                        Click(Item(form, 1), 3)
+                        Click(form.TM_cpy)
+                        Click(Item(form, 2), 3)
+                        On_Dialog(Sub(f) CType(f, DataForm).Bt_登録.PerformClick())
+                        Click(form.TM_Ent)
+                        Assert.True(Wait_Until(Function() form.MainMenu.Items.Count = 4))
+                        Dim copy As 設定.Menu = FMenu.TMenu(3)
+                        Assert.Equal({"a1", "pic", "pic2"}, copy.TMenu.Skip(1).Select(Function(m) m.Text).ToArray)
+                        Assert.Equal(copy.TMenu(2).IMageFile, copy.TMenu(3).IMageFile)
+                        Assert.True(FMenu.FileNmTbl(Integer.Parse(copy.TMenu(3).IMageFile)))
                         Assert.Empty(Messages)
                     End Sub)
                 End Sub)

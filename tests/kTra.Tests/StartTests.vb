@@ -60,6 +60,41 @@ Public Class StartTests
                     Assert.Equal(10, AppControl.AutoClipNo)
                     Assert.Equal("", AppControl.UseMenuFile)
                     Assert.Equal(BallColor.Green, AppControl.BallIcon)
+
+                    ' A menu path with commas and a comma as joining symbol come back as written.
+                    AppControl.UseMenuFile = "/x/a,1,2,b/y.pkTr"
+                    AppControl.LVEntChr = ","
+                    AppControl.AutoClipNo = 7
+                    Ctrl_File_Write(AppControl)
+                    AppControl.FileDataSet()
+                    Ctrl_File_Read()
+                    Assert.Equal("/x/a,1,2,b/y.pkTr", AppControl.UseMenuFile)
+                    Assert.Equal(",", AppControl.LVEntChr)
+                    Assert.Equal(7, AppControl.AutoClipNo)
+                    AppControl.FileDataSet()
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Settings_Refuse_A_Count_Above_The_Auto_Folder_Maximum()
+        Bar.Run(Sub()
+                    New_Menu()
+                    With_Bar(Sub(form)
+                        Dim saved As Integer = -1
+                        On_Dialog(Sub(f)
+                                      Dim settings As SettingsForm = CType(f, SettingsForm)
+                                      settings.TB_取得数.Text = (AppControl.AutoClipMax + 1).ToString
+                                      settings.Bt_設定.PerformClick()
+                                      saved = AppControl.AutoClipNo
+                                      If Not settings.IsDisposed Then settings.Bt_中止.PerformClick()
+                                  End Sub)
+                        Click(form.F_Menu)
+                        Click(form.Set_Menu)
+                        Assert.True(Wait_Until(Function() saved <> -1))
+                        Assert.Equal(10, saved)
+                        ' 中止 takes the focus from the box, which says it once more.
+                        Assert.Equal({MsgTbl.InputMaxError}, Messages.Distinct)
+                    End Sub)
                 End Sub)
     End Sub
 
