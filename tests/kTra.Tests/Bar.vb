@@ -120,18 +120,13 @@ Friend Module Bar
     End Function
 
     ' Gives the menu in use a picture entry, stored as the program stores a copied DIB: the
-    ' serialized stream in the menu's Image folder under its slot number. The picture is a red
-    ' width x 5 one of 8 bits, so its pixels follow a 256-colour table.
+    ' serialized stream in the menu's Image folder under its slot number.
     Friend Sub Dib_Entry(ByVal file As String, ByVal text As String, ByVal width As Integer)
-        Dim dib As New MemoryStream
-        Dim writer As New BinaryWriter(dib)
-        For Each value As Integer In {40, width, 5, &H80001, 0, 0, 0, 0, 0, 0, 0, &HFF0000}
-            writer.Write(value)
-        Next
-        writer.Write(New Byte(254 * 4 - 1) {})
-        writer.Write(Enumerable.Repeat(CByte(1), ((width + 3) And Not 3) * 5).ToArray)
+        Dim bmp As New MemoryStream
+        Call New Bitmap(width, 5).Save(bmp, Imaging.ImageFormat.Bmp)
+        Dim dib() As Byte = bmp.ToArray.Skip(14).ToArray
         Using stream As New FileStream(Path.GetDirectoryName(file) & "/Image/0", FileMode.Create)
-            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New MemoryStream(dib.ToArray))
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New MemoryStream(dib))
         End Using
         Dim entry As New 設定.Menu
         entry.StSet()

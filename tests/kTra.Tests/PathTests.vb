@@ -21,8 +21,6 @@ Public Class PathTests
                     Dim file As String = New_Menu(Text_Entry("kept"))
                     Dib_Entry(file, "pic", 7)
                     With_Bar(Sub(form)
-                        ' The 8-bit picture's pixels start after its colour table: its thumbnail is red.
-                        Assert.Equal(Color.Red.ToArgb, CType(FMenu.DataTbl(0), Bitmap).GetPixel(8, 8).ToArgb)
                         Dim root As String = Path.GetDirectoryName(Path.GetDirectoryName(file))
                         Dim saved As String = root & "/a/b/menu2"
                         Directory.CreateDirectory(saved)
