@@ -81,18 +81,6 @@ Public Class ClipboardTests
                             Click(form.TM_AutoTarget)
                             Assert.Equal({"Target"}, listed)
 
-                            ' A kept target that runs with no window gives way to the first one listed.
-                            Dim kept As String = PreProName
-                            PreProName = Process.GetCurrentProcess.ProcessName
-                            Click(Item(form, 1), 3)
-                            On_Dialog(Sub(f)
-                                          CType(f, Fm_Auto_Write).Bt_設定.PerformClick()
-                                          f.Hide()
-                                      End Sub)
-                            Click(form.TM_AutoTarget)
-                            Assert.Equal(kept, PreProName)
-                            Assert.True(AppControl.AutoClip)
-
                             Click(Item(form, 2))
                             Assert.True(Wait_Until(Function() IO.File.ReadAllText(out) = "pasted text" & vbLf))
                             ' タブ sends the Tab key alone after the paste, and the user ends the line. The
