@@ -302,12 +302,12 @@ Module 設定
             Dim Strs() As String = My.Settings.kTraCtrl.Split(CChar(","))
             ' The menu file path (first) and the joining symbol (last) may hold commas; the twelve
             ' fields between them never do, so the path ends where their shape begins.
-            Dim PathParts As Integer = 1
-            Do While PathParts < Strs.Length - 13 AndAlso
-                Not String.Join(",", Strs, PathParts, 12) Like "[01],#*,#*,[01],[01],[01],#*,#*,#*,[01],#*,[01]"
-                PathParts += 1
-            Loop
             If Strs.Length > 14 Then
+                Dim PathParts As Integer = 1
+                Do While PathParts < Strs.Length - 13 AndAlso
+                    Not String.Join(",", Strs, PathParts, 12) Like "[01],#*,#*,[01],[01],[01],#*,#*,#*,[01],#*,[01]"
+                    PathParts += 1
+                Loop
                 Strs = {String.Join(",", Strs, 0, PathParts)}.Concat(Strs.Skip(PathParts).Take(12)).Concat(
                     {String.Join(",", Strs, PathParts + 12, Strs.Length - PathParts - 12)}).ToArray
             End If
