@@ -147,6 +147,8 @@ Module 関数0
                                                                                                   IntPtr.Zero)
                                                         RTrg = Thumbnail_Equal_Chk(NewThumbnail,
                                                                                    FMenu.DataTbl(Integer.Parse(.TMenu(Ct0).IMageFile)))
+                                                        NewThumbnail.Dispose()
+                                                        NewImage.Dispose()
                                                         If RTrg Then
                                                             Return RTrg
                                                         End If
@@ -166,6 +168,8 @@ Module 関数0
 
                                                         RTrg = Thumbnail_Equal_Chk(NewThumbnail,
                                                                                    FMenu.DataTbl(Integer.Parse(.TMenu(Ct0).IMageFile)))
+                                                        ' NewImage is the entry's own picture, so only the thumbnail is disposed.
+                                                        NewThumbnail.Dispose()
                                                         If RTrg Then
                                                             Return RTrg
                                                         End If
@@ -187,6 +191,7 @@ Module 関数0
 
                                                         RTrg = Thumbnail_Equal_Chk(NewImage,
                                                                                    FMenu.DataTbl(Integer.Parse(.TMenu(Ct0).IMageFile)))
+                                                        NewImage.Dispose()
                                                         NewClone.Dispose()
                                                         If RTrg Then
                                                             Return RTrg
