@@ -792,7 +792,7 @@ Partial Public Class MainForm
         CapTimer.Enabled = False
 
         Dim Ystr As String = MsgTbl.FDlgCap
-        SetWiondowText(CInt(GetActiveWindow), Ystr)
+        SetWindowText(CInt(GetActiveWindow), Ystr)
     End Sub
 
     Private Sub Add_Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Add_Menu.Click
@@ -1369,7 +1369,7 @@ EndW:
         Try
             ' The returned previous window procedure is kept in P_hwndNext, and WindowProc_ClipGet
             ' forwards to it.
-            P_hwndNext = SetWindowLong1(hwnd, GWL_WNDPROC, ClipGetDelegate)
+            P_hwndNext = SetWindowLong(hwnd, GWL_WNDPROC, ClipGetDelegate)
         Catch ymessage As Exception
             MsgBox(ymessage.Message & " SubClass")
         End Try
@@ -1379,7 +1379,7 @@ EndW:
         Try
             ' Zero means not subclassed. Resetting it makes a second call do nothing.
             If P_hwndNext <> 0 Then
-                Dim ret As Integer = SetWindowLong2(hwnd, GWL_WNDPROC, P_hwndNext)
+                Dim ret As Integer = SetWindowLong(hwnd, GWL_WNDPROC, P_hwndNext)
                 P_hwndNext = 0
             End If
         Catch ymessage As Exception

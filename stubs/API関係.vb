@@ -151,14 +151,14 @@ Module API関係
         End Sub
     End Class
 
-    Public Function SetWindowLong1(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As SubClassProcDelegate) As Integer
+    Public Function SetWindowLong(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As SubClassProcDelegate) As Integer
         Dim sc As New SubClassWindow With {.Proc = dwNewLong, .Target = Control.FromHandle(New IntPtr(hwnd))}
         sc.AssignHandle(New IntPtr(hwnd))
         SubClasses(hwnd) = sc
         Return hwnd
     End Function
 
-    Public Function SetWindowLong2(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
+    Public Function SetWindowLong(ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
         Dim sc As SubClassWindow = Nothing
         If Not SubClasses.TryGetValue(hwnd, sc) Then Return 0
         SubClasses.Remove(hwnd)
@@ -257,7 +257,7 @@ Module API関係
         Return IntPtr.Zero
     End Function
 
-    Public Function SetWiondowText(ByVal hwnd As Integer, ByVal lpString As String) As Boolean
+    Public Function SetWindowText(ByVal hwnd As Integer, ByVal lpString As String) As Boolean
         Dim c As Control = Control.FromHandle(New IntPtr(hwnd))
         If c Is Nothing Then Return False
         c.Text = lpString
