@@ -36,7 +36,7 @@ Partial Public Class MainForm
 
     Private TimerFlg As MenuOperation
     Private BallFlg, BallMiniFlg As Boolean, FormMiniFlg As Boolean
-    Private fFormBackColor As Color
+    Private FormBackColor As Color
     Private SetFId As String
     Private appActive As Boolean = True
     Private WorkScreenHeight As Integer = 0

@@ -8,14 +8,14 @@ Module 設定
     Public MsgTbl As MsgTable
     Public FMenu As Menu
     Public UnDoInfo As UnDoInformation
-    Public tTTipPos As Point
-    Public fFormMiniWidth As Integer
-    Public fFormMiniPlus As Integer
-    Public tTexPlus As Integer
-    Public mMenuPlus As Integer
-    Public oOnClipTimer As Integer
-    Public wWindowTitleN As Integer
-    Public TargerName As String
+    Public TTipPos As Point
+    Public FormMiniWidth As Integer
+    Public FormMiniPlus As Integer
+    Public TexPlus As Integer
+    Public MenuPlus As Integer
+    Public OnClipTimer As Integer
+    Public WindowTitleN As Integer
+    Public TargetName As String
     Public LevelEnt As Menu
     Public FolderName() As String = {"Image"}
     Public PreProName As String = ""
