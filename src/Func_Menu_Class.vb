@@ -16,33 +16,30 @@ Public Class Func_Menu_Class
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
         MyBase.OnClick(e)
         Try
-            Dim yid As System.Text.StringBuilder = SelectID
-            Dim yentry As 設定.Menu = SelectEntry
-            Dim yform As SvFormat = SelectForm
             ' An entry with children only opens its drop-down, and an empty one holds nothing.
-            If yid.Length = 0 OrElse yentry.DtFmTbl Is Nothing OrElse yentry.TMenu.Length > 1 Then
+            If SelectID.Length = 0 OrElse SelectEntry.DtFmTbl Is Nothing OrElse SelectEntry.TMenu.Length > 1 Then
                 Return
             End If
-            If Do_Ope(yentry) Then
+            If Do_Ope(SelectEntry) Then
                 Return
             End If
 
-            FMenu.Idx = yid.ToString
+            FMenu.Idx = SelectID.ToString
             FMenu_Tbl_Set(K_Form, FMenu, Nothing, MenuOperation.動作, "")
             AppControl.ClipGetFlg = MenuOperation.NG
             Clipboard.Clear()
             AppControl.Ope = 200
             ' An added menu keeps its pictures in its own Image folder, next to its file.
-            If yform = SvFormat.Add Then
-                AppControl.TempMenu.Idx = yentry.workString(0)
+            If SelectForm = SvFormat.Add Then
+                AppControl.TempMenu.Idx = SelectEntry.workString(0)
             End If
-            Clipboard_Data_Set(New DataObject, AppControl.TempMenu, yform)
+            Clipboard_Data_Set(New DataObject, AppControl.TempMenu, SelectForm)
             K_Form.Clip_Timer_Start()
             AppControl.ClipGetFlg = MenuOperation.OK
             GC.Collect()
             Clip_direct_Write()
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Func_Menu_Class")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Func_Menu_Class")
         End Try
     End Sub
 

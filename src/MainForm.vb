@@ -62,12 +62,12 @@ Partial Public Class MainForm
                     BallMiniFlg = False
                     Ball_to_Form()
                 Else
-                    Dim yp As System.Drawing.Point = MousePosition
-                    Dim ymp As Integer = yp.Y
+                    Dim p As System.Drawing.Point = MousePosition
+                    Dim mp As Integer = p.Y
 
                     ' Otherwise the form is restored only when the pointer is at or below the
                     ' bottom of the working area.
-                    If ymp >= WorkScreenHeight Then
+                    If mp >= WorkScreenHeight Then
                         Ball_to_Form()
                     End If
                 End If
@@ -127,8 +127,8 @@ Partial Public Class MainForm
             ChangeTimer.Enabled = False
             TimerFlg = MenuOperation.OK
             Form_to_Ball()
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Form_Change_OnTimer")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Form_Change_OnTimer")
         End Try
     End Sub
 
@@ -230,8 +230,8 @@ Partial Public Class MainForm
             End If
             ' This is assigned last, so an exception earlier in Load leaves it unset.
             DeleAutoWriteFormShow = AddressOf Auto_Write_Form_Show
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " fm_kTra_Load")
+        Catch ex As Exception
+            MsgBox(ex.Message & " fm_kTra_Load")
         End Try
     End Sub
 
@@ -261,8 +261,8 @@ Partial Public Class MainForm
             ClipTimer.Dispose()
             CapTimer.Dispose()
             GC.Collect()
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " End_Ope")
+        Catch ex As Exception
+            MsgBox(ex.Message & " End_Ope")
         End Try
         End
     End Sub
@@ -279,18 +279,18 @@ Partial Public Class MainForm
             End If
         End If
 
-        Dim yp As New Point
+        Dim p As New Point
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Try
-                yp.X = e.X
+                p.X = e.X
                 ' The Y position is offset by the average item height. Example: 426 / 24 items =
                 ' 17.75, which rounds to 18 when stored.
-                yp.Y = e.Y + ContMenu.Size.Height / ContMenu.Items.Count
+                p.Y = e.Y + ContMenu.Size.Height / ContMenu.Items.Count
                 ' Mono opens the drop-down on any button; left open, it covers the dialog chosen next.
                 F_Menu.HideDropDown()
-                ContMenu.Show(PointToScreen(yp))
+                ContMenu.Show(PointToScreen(p))
                 Cont_Menu_Ctrl()
-            Catch ymessage As Exception
+            Catch ex As Exception
                 MsgBox("起動時ｴﾗｰ")
             End Try
         End If
@@ -299,8 +299,8 @@ Partial Public Class MainForm
     ' クリップボード登録状態により、コンテキストメニュー表示
     Friend Sub Cont_Menu_Ctrl()
         Try
-            Dim yactbl() As String
-            Dim ycmflg As Boolean = True
+            Dim actbl() As String
+            Dim cmflg As Boolean = True
 
             ' Source selection: with no stored copy, the clipboard is read. A bitmap stored by the
             ' viewer is read from the clipboard again. Anything else uses TempMenu.
@@ -314,10 +314,10 @@ Partial Public Class MainForm
                 End If
             End If
 
-            ' With nothing to register, ycmflg keeps TM_Ent and TM_In disabled, and EntMenuData
+            ' With nothing to register, cmflg keeps TM_Ent and TM_In disabled, and EntMenuData
             ' keeps its previous value.
             If GetClipData.DataAtbt = SvFormat.Null Then
-                ycmflg = False
+                cmflg = False
             Else
                 Data_Form.EntMenuData = GetClipData
             End If
@@ -330,7 +330,7 @@ Partial Public Class MainForm
             End If
 
             '開始データの項目位置から動作フォーマット分別設定
-            yactbl = FMenu.Idx.Split(",")
+            actbl = FMenu.Idx.Split(",")
             ' Every item is disabled first and then enabled by position, so a new context item
             ' must be reset here too.
             TM_Ent.Enabled = False
@@ -350,43 +350,43 @@ Partial Public Class MainForm
             TM_Do_Ope.Enabled = False
 
             ' A first index part of 0 means no entry is selected at the top level.
-            If Integer.Parse(yactbl(0)) = 0 Then
+            If Integer.Parse(actbl(0)) = 0 Then
                 TM_Empty_Ent.Enabled = True
                 If GetClipData.DataAtbt > 0 Then
                     TM_Ent.Enabled = True
                 End If
             Else
-                Dim ysctbl() As String = FMenu.Idx.Split(",")
-                Dim ytmenu() As 設定.Menu = Nothing
-                Menu_Tbl_Get(FMenu, ysctbl, ytmenu)
-                Select Case ytmenu(0).DataAtbt
+                Dim sctbl() As String = FMenu.Idx.Split(",")
+                Dim tmenu() As 設定.Menu = Nothing
+                Menu_Tbl_Get(FMenu, sctbl, tmenu)
+                Select Case tmenu(0).DataAtbt
                     Case SvFormat.Add
                         ' Add marks entries from an added menu, which opens read-only. Inside it,
                         ' only copy and image save are offered.
-                        If yactbl.Length > 1 Then
+                        If actbl.Length > 1 Then
                             TM_cpy.Enabled = True
-                            If Pic_Exist_JG(ytmenu(ytmenu.Length - 1)) Then
+                            If Pic_Exist_JG(tmenu(tmenu.Length - 1)) Then
                                 TM_PicSave.Enabled = True
                             End If
                         Else
-                            TM_Ent.Enabled = ycmflg
-                            TM_In.Enabled = ycmflg
+                            TM_Ent.Enabled = cmflg
+                            TM_In.Enabled = cmflg
                             TM_cut.Enabled = True
                             TM_cpy.Enabled = True
                         End If
                     Case SvFormat.Auto
-                        If yactbl.Length > 1 Then
+                        If actbl.Length > 1 Then
                             TM_cut.Enabled = True
                             TM_cpy.Enabled = True
-                            If Tex_Only_JG(ytmenu(ytmenu.Length - 1)) Then
+                            If Tex_Only_JG(tmenu(tmenu.Length - 1)) Then
                                 TM_TexAlt.Enabled = True
                             End If
-                            If Pic_Exist_JG(ytmenu(ytmenu.Length - 1)) Then
+                            If Pic_Exist_JG(tmenu(tmenu.Length - 1)) Then
                                 TM_PicSave.Enabled = True
                             End If
                         Else
-                            TM_Ent.Enabled = ycmflg
-                            TM_In.Enabled = ycmflg
+                            TM_Ent.Enabled = cmflg
+                            TM_In.Enabled = cmflg
                             TM_Nmchg.Enabled = True
                             TM_Empty_Ent.Enabled = True
                             TM_Empty_In.Enabled = True
@@ -395,24 +395,24 @@ Partial Public Class MainForm
                             TM_TexEnt.Enabled = True
                         End If
                     Case Else
-                        If ytmenu(ytmenu.Length - 1).DataAtbt = SvFormat.Null Then
+                        If tmenu(tmenu.Length - 1).DataAtbt = SvFormat.Null Then
                             TM_Empty_Entry.Enabled = True
                         Else
                             TM_cpy.Enabled = True
                         End If
                         ' A length of 1 or less means the entry has no children, so it can be
                         ' overwritten or have its text changed.
-                        If ytmenu(ytmenu.Length - 1).TMenu.Length <= 1 Then
+                        If tmenu(tmenu.Length - 1).TMenu.Length <= 1 Then
                             TM_Updt.Enabled = True
-                            If Tex_Only_JG(ytmenu(ytmenu.Length - 1)) Then
+                            If Tex_Only_JG(tmenu(tmenu.Length - 1)) Then
                                 TM_TexAlt.Enabled = True
                             End If
-                            If Pic_Exist_JG(ytmenu(ytmenu.Length - 1)) Then
+                            If Pic_Exist_JG(tmenu(tmenu.Length - 1)) Then
                                 TM_PicSave.Enabled = True
                             End If
                         End If
-                        TM_Ent.Enabled = ycmflg
-                        TM_In.Enabled = ycmflg
+                        TM_Ent.Enabled = cmflg
+                        TM_In.Enabled = cmflg
                         TM_DMove.Enabled = True
                         TM_Empty_Ent.Enabled = True
                         TM_Empty_In.Enabled = True
@@ -422,16 +422,16 @@ Partial Public Class MainForm
                 End Select
 
                 Dim sb As New StringBuilder
-                Dim yathd() As String = Nothing
-                Dim ydmef As String = ""
+                Dim athd() As String = Nothing
+                Dim dmef As String = ""
                 ' When OpeMode_judge accepts the entry, EntMenuData is replaced by a single text
                 ' entry built from sb. TM_Do_Ope then registers this entry.
-                If OpeMode_judge(ytmenu(ytmenu.Length - 1), sb, yathd, ydmef) Then
+                If OpeMode_judge(tmenu(tmenu.Length - 1), sb, athd, dmef) Then
                     TM_Do_Ope.Enabled = True
                     ReDim Data_Form.EntMenuData.TMenu(0)
-                    Dim ytmp() As 設定.Menu = Data_Form.EntMenuData.TMenu
+                    Dim tmp() As 設定.Menu = Data_Form.EntMenuData.TMenu
 
-                    With ytmp(0)
+                    With tmp(0)
                         ReDim .DataTbl(0)
                         ReDim .DtFmTbl(0)
                         .DataTbl(0) = sb.ToString
@@ -442,8 +442,8 @@ Partial Public Class MainForm
                 End If
             End If
 
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Cont_Menu_Ctrl")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Cont_Menu_Ctrl")
         End Try
     End Sub
 
@@ -458,113 +458,113 @@ Partial Public Class MainForm
 
 
         Try
-            Dim yope As MenuOperation
-            Dim yctbl() As 設定.Menu = Nothing
-            Dim ymctbl() As 設定.Menu
-            Dim ydtbl(), ydatbl() As String
+            Dim ope As MenuOperation
+            Dim ctbl() As 設定.Menu = Nothing
+            Dim mctbl() As 設定.Menu
+            Dim dtbl(), datbl() As String
 
             ' Dispatch uses the item's displayed text, so designer Text values must match these
-            ' strings. Text that matches nothing leaves yope at its default and falls through to
+            ' strings. Text that matches nothing leaves ope at its default and falls through to
             ' Case Else, which opens the entry form.
             Select Case sender.ToString
                 Case "登録"
-                    yope = MenuOperation.登録
+                    ope = MenuOperation.登録
                 Case "挿入"
-                    yope = MenuOperation.挿入
+                    ope = MenuOperation.挿入
 
                 Case "上書き"
-                    yope = MenuOperation.上書き
+                    ope = MenuOperation.上書き
                 Case "下層移動", "名前を変える", "テキスト変更"
-                    ReDim yctbl(0)
-                    Menu_Tbl_Get(FMenu, FMenu.Idx.Split(","), yctbl)
-                    Data_Form.TB_項目.Text = yctbl(yctbl.Length - 1).Text
+                    ReDim ctbl(0)
+                    Menu_Tbl_Get(FMenu, FMenu.Idx.Split(","), ctbl)
+                    Data_Form.TB_項目.Text = ctbl(ctbl.Length - 1).Text
                     If sender.ToString = "下層移動" Then
-                        yope = MenuOperation.下層移動
+                        ope = MenuOperation.下層移動
                     End If
                     If sender.ToString = "名前を変える" Then
-                        yope = MenuOperation.名前変更
+                        ope = MenuOperation.名前変更
                     End If
                     If sender.ToString = "テキスト変更" Then
-                        yope = MenuOperation.テキスト変更
-                        Data_Form.DataTextBox.Text = CStr(yctbl(yctbl.Length - 1).DataTbl(0))
+                        ope = MenuOperation.テキスト変更
+                        Data_Form.DataTextBox.Text = CStr(ctbl(ctbl.Length - 1).DataTbl(0))
                     End If
                 Case "テキスト入力"
-                    yope = MenuOperation.テキスト入力
+                    ope = MenuOperation.テキスト入力
                     Data_Form.DataTextBox.Text = ""
 
                 Case "空項目へ登録"
-                    yope = MenuOperation.空項目へ登録
+                    ope = MenuOperation.空項目へ登録
 
                 Case "空項目の登録"
-                    yope = MenuOperation.空項目の登録
+                    ope = MenuOperation.空項目の登録
                 Case "空項目の挿入"
-                    yope = MenuOperation.空項目の挿入
+                    ope = MenuOperation.空項目の挿入
 
                 Case "階層登録"
-                    yope = MenuOperation.階層登録
+                    ope = MenuOperation.階層登録
 
                 Case "切り取り"
-                    yope = MenuOperation.切り取り
+                    ope = MenuOperation.切り取り
 
                 Case "コピー"
-                    yope = MenuOperation.コピー
+                    ope = MenuOperation.コピー
 
                 Case MsgTbl.DoMailSend, MsgTbl.DoUrlOpen, MsgTbl.DoFileOpen, MsgTbl.EntClip
-                    yope = MenuOperation.動作
+                    ope = MenuOperation.動作
 
                 Case "自動貼り付け先設定"
-                    yope = MenuOperation.自動貼り付け先設定
+                    ope = MenuOperation.自動貼り付け先設定
 
                 Case "画像をファイルへ保存"
-                    yope = MenuOperation.画像データ保存
+                    ope = MenuOperation.画像データ保存
 
                 Case "クリップボードへ登録"
-                    yope = MenuOperation.動作
+                    ope = MenuOperation.動作
             End Select
 
-            FMenu.OpeN = CInt(yope)
-            Select Case yope
+            FMenu.OpeN = CInt(ope)
+            Select Case ope
 
                 Case MenuOperation.切り取り
-                    ydtbl = FMenu.Idx.Split(",")
+                    dtbl = FMenu.Idx.Split(",")
                     ' The auto-clip position is read before the cut changes the menu. Cuts taken
                     ' from the auto-clip folder are not added to undo.
-                    Dim ycpos As Integer = CInt(Get_Auto_Clip_Pos(FMenu))
+                    Dim cpos As Integer = CInt(Get_Auto_Clip_Pos(FMenu))
                     FMenu_Tbl_Set(Me, FMenu, Nothing, CType(FMenu.OpeN, MenuOperation), "")
                     Menu_Body_ReWrite(Me)
                     Menu_File_Write(AppControl.UseMenuFile, MenuOperation.上書き)
-                    If Integer.Parse(ydtbl(0)) <> ycpos Then
+                    If Integer.Parse(dtbl(0)) <> cpos Then
                         UnDo_Ent(FMenu, UnDoInfo, OperationScope.All)
                     End If
 
                 Case MenuOperation.階層登録
                     Dim i As Integer
-                    Dim yetmp As Integer
+                    Dim etmp As Integer
 
                     ' Index 0 is not an entry, so the copy starts at 1.
-                    yetmp = LevelEnt.TMenu.Length
-                    For i = 1 To yetmp - 1
+                    etmp = LevelEnt.TMenu.Length
+                    For i = 1 To etmp - 1
                         MenuTbl_Clean_Ope(LevelEnt.TMenu(i), MenuOperation.登録, LevelEnt.TMenu(i).DataAtbt)
-                        ydtbl = FMenu.Idx.Split(",")
-                        Dim iMax As Integer = ydtbl.Length
-                        Dim yT_Idx As New StringBuilder
+                        dtbl = FMenu.Idx.Split(",")
+                        Dim iMax As Integer = dtbl.Length
+                        Dim T_Idx As New StringBuilder
 
                         Dim j As Integer
-                        ' ydatbl is the same array as ydtbl, so the increment also changes what
-                        ' yT_Idx is built from. The next entry goes one place further down.
+                        ' datbl is the same array as dtbl, so the increment also changes what
+                        ' T_Idx is built from. The next entry goes one place further down.
                         ' Example: "2,3" becomes "2,4".
-                        ydatbl = ydtbl
-                        ydatbl(iMax - 1) = CStr(CDbl(ydatbl(iMax - 1)) + 1)
+                        datbl = dtbl
+                        datbl(iMax - 1) = CStr(CDbl(datbl(iMax - 1)) + 1)
                         For j = 0 To iMax - 1
-                            yT_Idx.Append(ydtbl(j))
+                            T_Idx.Append(dtbl(j))
                             If j < iMax - 1 Then
-                                yT_Idx.Append(",")
+                                T_Idx.Append(",")
                             End If
                         Next
 
                         FMenu_Tbl_Set(Me, FMenu, LevelEnt.TMenu(i), CType(FMenu.OpeN, MenuOperation), LevelEnt.TMenu(i).Text)
 
-                        FMenu.Idx = yT_Idx.ToString
+                        FMenu.Idx = T_Idx.ToString
                     Next
 
                     Menu_Body_ReWrite(Me)
@@ -599,24 +599,24 @@ Partial Public Class MainForm
                     Auto_Write_Form_Show()
 
                 Case MenuOperation.画像データ保存
-                    ReDim ymctbl(0)
-                    Menu_Tbl_Get(FMenu, FMenu.Idx.Split(","), ymctbl)
-                    Dim ydxtbl() As String = FMenu.Idx.Split(",")
-                    Dim ypicF As String
-                    If FMenu.TMenu(Integer.Parse(ydxtbl(0))).DataAtbt = SvFormat.Add Then
-                        ypicF = FMenu.TMenu(Integer.Parse(ydxtbl(0))).IMageFile
+                    ReDim mctbl(0)
+                    Menu_Tbl_Get(FMenu, FMenu.Idx.Split(","), mctbl)
+                    Dim dxtbl() As String = FMenu.Idx.Split(",")
+                    Dim picF As String
+                    If FMenu.TMenu(Integer.Parse(dxtbl(0))).DataAtbt = SvFormat.Add Then
+                        picF = FMenu.TMenu(Integer.Parse(dxtbl(0))).IMageFile
                     Else
-                        ypicF = AppControl.UseMenuFile
+                        picF = AppControl.UseMenuFile
                     End If
-                    Save_Pic_to_File(ymctbl(ymctbl.Length - 1), ypicF)
+                    Save_Pic_to_File(mctbl(mctbl.Length - 1), picF)
 
                 Case Else
                     Ent_Form_Show()
 
             End Select
 
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Cont_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Cont_Menu_Click")
         End Try
     End Sub
 
@@ -633,18 +633,18 @@ Partial Public Class MainForm
     Private Sub Ent_Form_Show()
         Try
             Data_Form.StartPosition = FormStartPosition.Manual
-            Dim yp As Point = MousePosition
-            yp.X = yp.X - Data_Form.Size.Width / 2
-            yp.Y = yp.Y - Data_Form.Size.Height / 2
-            Data_Form.Location = yp
+            Dim p As Point = MousePosition
+            p.X = p.X - Data_Form.Size.Width / 2
+            p.Y = p.Y - Data_Form.Size.Height / 2
+            Data_Form.Location = p
             Data_Form.ShowForm()
             ActTimer.Enabled = True
             ActTimer.Start()
             Data_Form.ShowDialog()
             ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
             Enabled = True
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Ent_Form_Show")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Ent_Form_Show")
         End Try
 
     End Sub
@@ -652,17 +652,17 @@ Partial Public Class MainForm
     Private Sub Auto_Write_Form_Show()
         Try
             Auto_Write_Form.StartPosition = FormStartPosition.Manual
-            Dim yp As Point = MousePosition
-            yp.X = yp.X - Auto_Write_Form.Size.Width / 2
-            yp.Y = yp.Y - Auto_Write_Form.Size.Height / 2
-            Auto_Write_Form.Location = yp
+            Dim p As Point = MousePosition
+            p.X = p.X - Auto_Write_Form.Size.Width / 2
+            p.Y = p.Y - Auto_Write_Form.Size.Height / 2
+            Auto_Write_Form.Location = p
             If Auto_Write_Form.Auto_Write_Form_Show Then
                 Auto_Write_Form.ShowDialog()
                 ' Mono enables the forms behind a modal dialog again only when it is closed, not hidden or disposed.
                 Enabled = True
             End If
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Auto_Write_Form_Show")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Auto_Write_Form_Show")
         End Try
     End Sub
 
@@ -692,8 +692,8 @@ Partial Public Class MainForm
             Else
                 ReDo_Menu.Enabled = True
             End If
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " F_Menu_DropDownOpening")
+        Catch ex As Exception
+            MsgBox(ex.Message & " F_Menu_DropDownOpening")
         End Try
     End Sub
 
@@ -706,8 +706,8 @@ Partial Public Class MainForm
             For i As Integer = FMenu.TMenu.Length - 1 To 1 Step -1
                 MainMenu.Items.RemoveAt(i)
             Next
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Menu_Clear")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Menu_Clear")
         End Try
     End Sub
 
@@ -791,16 +791,14 @@ Partial Public Class MainForm
         CapTimer.Stop()
         CapTimer.Enabled = False
 
-        Dim Ystr As String = MsgTbl.FDlgCap
-        SetWindowText(CInt(GetActiveWindow), Ystr)
+        SetWindowText(CInt(GetActiveWindow), MsgTbl.FDlgCap)
     End Sub
 
     Private Sub Add_Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Add_Menu.Click
         Try
             CapTimer.Enabled = True
             CapTimer.Start()
-            Dim ytemp As String = Get_AddMenu_File()
-            FB_Dialog.Description = MsgTbl.FDlgAdd & vbCrLf & vbCrLf & ytemp
+            FB_Dialog.Description = MsgTbl.FDlgAdd & vbCrLf & vbCrLf & Get_AddMenu_File()
             FB_Dialog.ShowNewFolderButton = False
             Select Case FB_Dialog.ShowDialog
                 Case Windows.Forms.DialogResult.OK
@@ -827,8 +825,8 @@ Partial Public Class MainForm
                 Case Windows.Forms.DialogResult.Cancel
                     Exit Sub
             End Select
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Add_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Add_Menu_Click")
         End Try
     End Sub
 
@@ -881,8 +879,8 @@ Partial Public Class MainForm
                 Case Windows.Forms.DialogResult.Cancel
                     Exit Sub
             End Select
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " New_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " New_Menu_Click")
         End Try
     End Sub
 
@@ -891,11 +889,10 @@ Partial Public Class MainForm
 
         ' Size in KB, rounded: 1500 bytes gives 1.96, shown as 2. Math.Round rounds halves to
         ' even, so 2048 bytes gives 2.5, shown as 2, and 0 bytes shows 0.
-        Dim synch As Double = System.Math.Round((fi.Length / 1024) + 0.5)
-        Dim ytime As String = synch.ToString("#,##0")
+        Dim Kb As String = System.Math.Round((fi.Length / 1024) + 0.5).ToString("#,##0")
         MsgBox("使用中ﾒﾆｭｰ情報" & vbCrLf & _
                vbCrLf & " ﾌｫﾙﾀﾞｰ  :  " & Dir_Name_Get(AppControl.UseMenuFile, Folder.Menu) & _
-               vbCrLf & " ﾌｧｲﾙ     :  " & Dir_Name_Get(AppControl.UseMenuFile, Folder.FName) & " (" & ytime & "KB)")
+               vbCrLf & " ﾌｧｲﾙ     :  " & Dir_Name_Get(AppControl.UseMenuFile, Folder.FName) & " (" & Kb & "KB)")
     End Sub
 
     Private Sub Start_Menu()
@@ -960,8 +957,8 @@ Partial Public Class MainForm
                     ' Cancelling the folder choice here ends the app without saving.
                     End_Ope(MenuOperation.NG)
             End Select
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " New_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " New_Menu_Click")
         End Try
     End Sub
 
@@ -969,8 +966,8 @@ Partial Public Class MainForm
         Try
             FMenu = UnDo_ReDo_Get(OperationScope.UnDo, FMenu, UnDoInfo)
             Menu_Body_ReWrite(Me)
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " UnDo_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " UnDo_Menu_Click")
         End Try
     End Sub
 
@@ -978,8 +975,8 @@ Partial Public Class MainForm
         Try
             FMenu = UnDo_ReDo_Get(OperationScope.ReDo, FMenu, UnDoInfo)
             Menu_Body_ReWrite(Me)
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " ReDo_Menu_Click")
+        Catch ex As Exception
+            MsgBox(ex.Message & " ReDo_Menu_Click")
         End Try
     End Sub
 
@@ -1020,7 +1017,7 @@ Partial Public Class MainForm
     Private Sub Help_Menu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Help_Menu.Click
         Try
             ShellExecute(HelpOnline)
-        Catch ymessage As Exception
+        Catch ex As Exception
         End Try
     End Sub
 
@@ -1043,7 +1040,7 @@ Partial Public Class MainForm
 
             FormBoundsSize = Me.Bounds.Size
 
-            Dim yrgn As Integer = CreateEllipticRgn(0, 0, AppControl.BallSize.X, AppControl.BallSize.Y)
+            Dim rgn As Integer = CreateEllipticRgn(0, 0, AppControl.BallSize.X, AppControl.BallSize.Y)
             FormStyle = CInt(FormBorderStyle)
             FormBorderStyle = Windows.Forms.FormBorderStyle.None
 
@@ -1063,10 +1060,10 @@ Partial Public Class MainForm
             scb.Y = Screen.PrimaryScreen.Bounds.Height
             Location = P_IN_Area(scb, mctr, AppControl.BallSize.X)
 
-            Dim ret As Integer = SetWindowRgn(CInt(Handle), yrgn, True)
-            If ret = 0 Then ret = DeleteObject(yrgn)
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Form_to_Ball")
+            Dim ret As Integer = SetWindowRgn(CInt(Handle), rgn, True)
+            If ret = 0 Then ret = DeleteObject(rgn)
+        Catch ex As Exception
+            MsgBox(ex.Message & " Form_to_Ball")
         End Try
         Me.Enabled = True
     End Sub
@@ -1094,12 +1091,12 @@ Partial Public Class MainForm
 
             Size = FormBoundsSize
 
-            Dim yrgn As Integer = CreateRectRgn(0, 0, FormBoundsSize.Width, FormBoundsSize.Height)
-            Dim ret As Integer = SetWindowRgn(CInt(Handle), yrgn, True)
-            If ret = 0 Then ret = DeleteObject(yrgn)
+            Dim rgn As Integer = CreateRectRgn(0, 0, FormBoundsSize.Width, FormBoundsSize.Height)
+            Dim ret As Integer = SetWindowRgn(CInt(Handle), rgn, True)
+            If ret = 0 Then ret = DeleteObject(rgn)
             Menu_Body_ReWrite(Me)
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Ball_to_Form")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Ball_to_Form")
         End Try
         Me.Enabled = True
     End Sub
@@ -1124,8 +1121,8 @@ Partial Public Class MainForm
                Windows.Forms.MouseButtons.Left Then
                 Me.Location += CType(e.Location - CType(mousePoint, Size), Size)
             End If
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " PB_Ball_MouseMove")
+        Catch ex As Exception
+            MsgBox(ex.Message & " PB_Ball_MouseMove")
         End Try
     End Sub
 
@@ -1156,8 +1153,8 @@ Partial Public Class MainForm
             Clip_Color_Chg()
             ClipTimer.Enabled = True
             ClipTimer.Start()
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Clip_Timer_Start")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Clip_Timer_Start")
         End Try
     End Sub
 
@@ -1166,8 +1163,8 @@ Partial Public Class MainForm
             Clip_Color_Bak()
             ClipTimer.Stop()
             ClipTimer.Enabled = False
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " Clip_Change_OnTimer")
+        Catch ex As Exception
+            MsgBox(ex.Message & " Clip_Change_OnTimer")
         End Try
     End Sub
 
@@ -1179,7 +1176,6 @@ Partial Public Class MainForm
     Public Function WindowProc_ClipGet(ByVal hwnd As Integer, ByVal uMsg As Integer, _
              ByVal wParam As Integer, ByVal lParam As Integer) As Integer
 
-        Dim yRetValue As Integer
         'イベント処理
         Try
             'クリップボード取得禁止中の場合
@@ -1199,20 +1195,20 @@ Partial Public Class MainForm
 
                 Select Case uMsg
                     Case WM_DRAWCLIPBOARD
-                        Dim yPID As Integer
+                        Dim PID As Integer
                         'アクティブウインドウがﾒｲﾝﾌｫｰﾑなら、クリップボード処理なし
-                        Dim yHwnd As IntPtr
+                        Dim ForegroundHwnd As IntPtr
                         ' A clipboard change made while this form is in the foreground comes from
                         ' the app itself, so it is not recorded.
                         If Handle = GetForegroundWindow Then
                             GoTo EndX
                         End If
-                        yHwnd = GetForegroundWindow
+                        ForegroundHwnd = GetForegroundWindow
 
                         'イベントが発生したここのプロセスIDを取得し、それからプロセスのインスタンスを取得
                         'イベントが連続して多重発生する場合があり、その確認も含めて取得する
-                        GetWindowThreadProcessId(yHwnd, yPID)
-                        Using p As Process = Process.GetProcessById(yPID)
+                        GetWindowThreadProcessId(ForegroundHwnd, PID)
+                        Using p As Process = Process.GetProcessById(PID)
 
                             '発生ﾌﾟﾛｾｽが存在しない場合、クリップボード処理なし
                             If p.HasExited Then
@@ -1352,16 +1348,14 @@ Partial Public Class MainForm
 EndX:
             AppControl.ClipChkFlg = False
             AppControl.ClipDoingFlg = False
-        Catch ymessage As Exception
+        Catch ex As Exception
             ' A failed capture clears the flags too, so the next copy is taken.
             AppControl.ClipChkFlg = False
             AppControl.ClipDoingFlg = False
         End Try
 
 EndW:
-        yRetValue = CallWindowProc(P_hwndNext, hwnd, uMsg, wParam, lParam)
-
-        Return yRetValue
+        Return CallWindowProc(P_hwndNext, hwnd, uMsg, wParam, lParam)
 
     End Function
 
@@ -1370,8 +1364,8 @@ EndW:
             ' The returned previous window procedure is kept in P_hwndNext, and WindowProc_ClipGet
             ' forwards to it.
             P_hwndNext = SetWindowLong(hwnd, GWL_WNDPROC, ClipGetDelegate)
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " SubClass")
+        Catch ex As Exception
+            MsgBox(ex.Message & " SubClass")
         End Try
     End Sub
 
@@ -1382,8 +1376,8 @@ EndW:
                 Dim ret As Integer = SetWindowLong(hwnd, GWL_WNDPROC, P_hwndNext)
                 P_hwndNext = 0
             End If
-        Catch ymessage As Exception
-            MsgBox(ymessage.Message & " UnSubClass")
+        Catch ex As Exception
+            MsgBox(ex.Message & " UnSubClass")
         End Try
     End Sub
 End Class
