@@ -28,7 +28,7 @@ Public Class Func_Menu_Class
             FMenu_Tbl_Set(K_Form, FMenu, Nothing, MenuOperation.動作, "")
             AppControl.ClipGetFlg = MenuOperation.NG
             Clipboard.Clear()
-            AppControl.Ope = 200
+            AppControl.Ope = MenuOperation.Menu
             ' An added menu keeps its pictures in its own Image folder, next to its file.
             If SelectForm = SvFormat.Add Then
                 AppControl.TempMenu.Idx = SelectEntry.workString(0)

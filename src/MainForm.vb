@@ -307,7 +307,7 @@ Partial Public Class MainForm
             If AppControl.TempMenu.DataAtbt <= 0 Then
                 GetClipData = Get_ClipData()
             Else
-                If AppControl.TempMenu.OpeN = 500 And AppControl.TempMenu.DataAtbt = SvFormat.BMap Then
+                If AppControl.TempMenu.OpeN = MenuOperation.Clip And AppControl.TempMenu.DataAtbt = SvFormat.BMap Then
                     GetClipData = Get_ClipData()
                 Else
                     GetClipData = AppControl.TempMenu
@@ -587,7 +587,7 @@ Partial Public Class MainForm
                     ' write is not recorded as a new copy.
                     AppControl.ClipGetFlg = MenuOperation.NG
                     Clipboard.Clear()
-                    AppControl.Ope = 200
+                    AppControl.Ope = MenuOperation.Menu
                     Dim d As New DataObject
                     Clipboard_Data_Set(d, AppControl.TempMenu, SvFormat.Text)
                     Clip_Timer_Start()
@@ -1238,9 +1238,9 @@ Partial Public Class MainForm
                         'クリップボードﾃﾞｰﾀ取得
                         'ﾃｷｽﾄで取得した場合は、そのまま通常処理
                         Dim SaveO As MenuOperation = MenuOperation.Clip
-                        ' Ope 500 marks a read caused by a clipboard change. It is reset to the
-                        ' Clip value when the clipboard holds no readable text.
-                        AppControl.Ope = 500
+                        ' Ope Clip marks a read caused by a clipboard change. It is set to Clip
+                        ' again when the clipboard holds no readable text.
+                        AppControl.Ope = MenuOperation.Clip
                         Dim GetData As 設定.Menu = Get_ClipData()
 
                         If GetData.Text = Nothing Then
@@ -1250,10 +1250,10 @@ Partial Public Class MainForm
 
                         ' TempMenu keeps the latest copy even when AutoClip is off or the copy is
                         ' a duplicate, so the context menu can still offer it. With OpeN set to
-                        ' 500, Cont_Menu_Ctrl reads bitmaps from the clipboard again instead of
+                        ' Clip, Cont_Menu_Ctrl reads bitmaps from the clipboard again instead of
                         ' using this copy.
                         AppControl.TempMenu = GetData
-                        AppControl.TempMenu.OpeN = 500
+                        AppControl.TempMenu.OpeN = MenuOperation.Clip
 
                         '自動取得未選択ならクリップボード処理終了
                         If Not AppControl.AutoClip Then

@@ -76,7 +76,7 @@ Module MenuDirectProcessor
                     ' "0,2,2" and "0,2,3".
                     .Idx = IDTree & "," & j.ToString
                     .ID = -999
-                    .OpeN = -999
+                    .OpeN = 設定.MenuOperation.NG
                     ' The copy drops its children so each flat row holds one node. The recursive
                     ' call reads the children from the source node, not from this copy.
                     .TMenu = Nothing
@@ -208,9 +208,9 @@ Module MenuDirectProcessor
                             Select Case SetMenu.DtFmTbl(i)
                                 Case DataFormats.Bitmap, DataFormats.Dib, DataFormats.EnhancedMetafile
                                     'テンポラリーの画像をイメージフォルダに保存する。
-                                    If 設定.AppControl.Ope = 500 Then
+                                    If 設定.AppControl.Ope = 設定.MenuOperation.Clip Then
                                         ' The image branch runs only while 設定.AppControl.Ope is
-                                        ' 500. The name returned here is used as the file name
+                                        ' Clip. The name returned here is used as the file name
                                         ' and, through Idx, as the slot in 設定.FMenu.DataTbl,
                                         ' FileNmTbl and workString. Image_Save parses it with
                                         ' Int32.Parse, so it must be a whole number.
