@@ -866,7 +866,6 @@ Partial Public Class MainForm
                     Me.Enabled = False
                     Menu_Clear()
                     FMenu = New 設定.Menu
-                    FMenu = New 設定.Menu
                     FMenu.StSet()
                     UnDo_Clear(UnDoInfo)
                     UnDo_Ent(FMenu, UnDoInfo, OperationScope.Top)
@@ -936,7 +935,6 @@ Partial Public Class MainForm
                         fname = psT(psT.Length - 1)
                         sb.Append("\" & fname & "." & AppControl.Menuatbt)
 
-                        FMenu = New 設定.Menu
                         FMenu = New 設定.Menu
                         FMenu.StSet()
                         Menu_File_Write(sb.ToString, MenuOperation.NewMenu)
@@ -1283,7 +1281,7 @@ Partial Public Class MainForm
                         '自動保存を実行
                         'ﾒﾆｭｰが０や規定数を超えている場合の取得処理
                         Dim oldIdx As String
-                        Dim delentm, mvitem, entitem As 設定.Menu
+                        Dim delentm, mvitem As 設定.Menu
                         Dim ii As Integer
 
                         FMenu.Idx = Get_Auto_Clip_Pos(FMenu)

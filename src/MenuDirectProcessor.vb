@@ -289,7 +289,7 @@ Module MenuDirectProcessor
     ''' <param name="OutMenu">コピーするメニュー</param>
     ''' <param name="SetMenu">コピーされるメニュー</param>
     Public Sub Menu_Tbl_Cpy(ByRef OutMenu As 設定.Menu, ByVal SetMenu As 設定.Menu)
-        Dim TMenu1 As New 設定.Menu
+        Dim CopyMenu As New 設定.Menu
         Try
             Dim ms As New System.IO.MemoryStream()
             Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
@@ -303,7 +303,7 @@ Module MenuDirectProcessor
             ms.Seek(0, System.IO.SeekOrigin.Begin)
             ' A BinaryFormatter round trip gives a deep copy of the whole subtree. Whatever cannot
             ' be serialized must be put back by hand afterwards.
-            TMenu1 = CType(bf.Deserialize(ms), 設定.Menu)
+            CopyMenu = CType(bf.Deserialize(ms), 設定.Menu)
             ms.Dispose()
             If Not SetMenu.DtFmTbl Is Nothing Then
                 Dim i As Integer
@@ -312,14 +312,14 @@ Module MenuDirectProcessor
                         ' Enhanced metafile data is set back to the source's own object, so both
                         ' menus share one metafile. This needs DataTbl to have at least as many
                         ' entries as DtFmTbl.
-                        TMenu1.DataTbl(i) = SetMenu.DataTbl(i)
+                        CopyMenu.DataTbl(i) = SetMenu.DataTbl(i)
                     End If
                 Next
             End If
             'OBJのコピー
-            TMenu1.MenuBody = SetMenu.MenuBody
+            CopyMenu.MenuBody = SetMenu.MenuBody
             ' If serializing throws, OutMenu is left unchanged and only a message box is shown.
-            OutMenu = TMenu1
+            OutMenu = CopyMenu
         Catch ex As Exception
             MsgBox(ex.Message & " Menu_Tbl_Cpy")
         End Try
@@ -352,11 +352,11 @@ Module MenuDirectProcessor
                         If iTClip.EMeta_File_Save(CType(meta.Clone, System.Drawing.Imaging.Metafile), InMenu.IMageFile) Then
                             設定.FMenu.FileNmTbl(Int32.Parse(InMenu.Idx)) = True
                             設定.FMenu.DataTbl(Int32.Parse(InMenu.Idx)) = meta.GetThumbnailImage(設定.AppControl.ImageSize, 設定.AppControl.ImageSize, Nothing, IntPtr.Zero)
-                            Dim finfo1 As New System.IO.FileInfo(InMenu.IMageFile)
+                            Dim finfo As New System.IO.FileInfo(InMenu.IMageFile)
                             ' Adding 0.5 before rounding pushes part of a kilobyte up to the next
                             ' whole number. For 1,500 bytes: 1.46 + 0.5 = 1.96, shown as "2 KB".
                             ' The format adds thousands separators, as in "12,345 KB".
-                            Dim i As Double = Math.Round(finfo1.Length / 1024.0 + 0.5)
+                            Dim i As Double = Math.Round(finfo.Length / 1024.0 + 0.5)
                             Dim File_Size As String = i.ToString("#,##0")
                             設定.FMenu.workString(Int32.Parse(InMenu.Idx)) = meta.Size.Width.ToString & "×" & meta.Size.Height.ToString & " (" & File_Size & " KB)"
                         End If
@@ -372,19 +372,19 @@ Module MenuDirectProcessor
                         ' stream, not raw DIB bytes, and must be deserialized to be read back.
                         ms.Seek(0, System.IO.SeekOrigin.Begin)
                         'BinaryFormatterの作成
-                        Dim bf2 As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                        Dim bf As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
                         'ファイルを開く
                         Dim fs As System.IO.FileStream = New System.IO.FileStream(InMenu.IMageFile, System.IO.FileMode.Create)
                         'シリアル化し、書き込む
-                        bf2.Serialize(fs, ms)
+                        bf.Serialize(fs, ms)
                         '閉じる
                         fs.Close()
                         fs.Dispose()
                         Dim iBmp As Image = 関数0.CreateBitmapFromDIB(CType(InMenu.TipData, System.IO.MemoryStream))
                         設定.FMenu.FileNmTbl(Int32.Parse(InMenu.Idx)) = True
                         設定.FMenu.DataTbl(Int32.Parse(InMenu.Idx)) = iBmp.GetThumbnailImage(設定.AppControl.ImageSize, 設定.AppControl.ImageSize, Nothing, IntPtr.Zero)
-                        Dim finfo2 As New System.IO.FileInfo(InMenu.IMageFile)
-                        Dim i As Double = Math.Round(finfo2.Length / 1024.0 + 0.5)
+                        Dim finfo As New System.IO.FileInfo(InMenu.IMageFile)
+                        Dim i As Double = Math.Round(finfo.Length / 1024.0 + 0.5)
                         Dim File_Size As String = i.ToString("#,##0")
                         設定.FMenu.workString(Int32.Parse(InMenu.Idx)) = iBmp.Size.Width.ToString & "×" & iBmp.Size.Height.ToString & " (" & File_Size & " KB)"
                         iBmp.Dispose()
@@ -398,8 +398,8 @@ Module MenuDirectProcessor
                         iBmp.Save(InMenu.IMageFile, System.Drawing.Imaging.ImageFormat.Bmp)
                         設定.FMenu.FileNmTbl(Int32.Parse(InMenu.Idx)) = True
                         設定.FMenu.DataTbl(Int32.Parse(InMenu.Idx)) = iBmp.GetThumbnailImage(設定.AppControl.ImageSize, 設定.AppControl.ImageSize, Nothing, IntPtr.Zero)
-                        Dim finfo3 As New System.IO.FileInfo(InMenu.IMageFile)
-                        Dim i As Double = Math.Round(finfo3.Length / 1024.0 + 0.5)
+                        Dim finfo As New System.IO.FileInfo(InMenu.IMageFile)
+                        Dim i As Double = Math.Round(finfo.Length / 1024.0 + 0.5)
                         Dim File_Size As String = i.ToString("#,##0")
                         設定.FMenu.workString(Int32.Parse(InMenu.Idx)) = iBmp.Size.Width.ToString & "×" & iBmp.Size.Height.ToString & " (" & File_Size & " KB)"
                     Catch ex As Exception
@@ -574,8 +574,7 @@ Module MenuDirectProcessor
                             If 設定.FMenu.TMenu(Mj).TMenu(ni).DataAtbt = 設定.SvFormat.Null Then
                                 .BackColor = 設定.ClipColorControl.Null
                             Else
-                                Dim new_menu1 As Func_Menu_Class = Nothing
-                                関数1.Do_Ope_Color_Ctrl(new_menu1, new_tool, 設定.FMenu.TMenu(Mj).TMenu(ni))
+                                関数1.Do_Ope_Color_Ctrl(Nothing, new_tool, 設定.FMenu.TMenu(Mj).TMenu(ni))
                             End If
 
                             .ToolTipText = 設定.FMenu.TMenu(Mj).TMenu(ni).TipData
@@ -666,8 +665,7 @@ Module MenuDirectProcessor
                             If InMenu.TMenu(i).DataAtbt = 設定.SvFormat.Null Then
                                 .BackColor = 設定.ClipColorControl.Null
                             Else
-                                Dim new_menu1 As Func_Menu_Class = Nothing
-                                関数1.Do_Ope_Color_Ctrl(new_menu1, new_tool, InMenu.TMenu(i))
+                                関数1.Do_Ope_Color_Ctrl(Nothing, new_tool, InMenu.TMenu(i))
                             End If
 
                             If Not InMenu.TMenu(i).DtFmTbl Is Nothing Then

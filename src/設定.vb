@@ -269,8 +269,6 @@ Module 設定
             MsgTbl.StSet()
             FMenu = Nothing
             FMenu.StSet()
-            Dim dummy_Menu As MainForm = K_Form
-            dummy_Menu = Nothing
 
             Call Ctrl_File_Read()
             AppControl.StSet()
@@ -451,7 +449,6 @@ Module 設定
                 In_Menu = CType(B_Formatter.Deserialize(M_Stream), Menu())
             End Using
             FMenu = Nothing
-            FMenu = Nothing
             Call FMenu_from_GetFileData(FMenu, In_Menu)
             AppControl.UseMenuFile = FileName
             Call Image_from_ImFile(FMenu)
@@ -592,7 +589,6 @@ Module 設定
 
             Dim LoadDir As String = Dir_Name_Get(AppControl.UseMenuFile, Folder.Image) & "\"
 
-            Dim IC As New ImageConverter
             Dim ip As Integer
 
             For ip = 0 To InMenu.FileNmTbl.Length - 1
@@ -658,8 +654,7 @@ Module 設定
                         ReDim Preserve InMenu.workString(InMenu.FileNmTbl.Length - 1)
                         Dim LoadDir As String = Dir_Name_Get(ImgFileName, Folder.Image) & "\"
                         Dim ix As Integer = .AddOffset
-                        Dim IC As New ImageConverter
-                        Dim it As Integer
+                                    Dim it As Integer
                         For it = 0 To .FileNmTbl.Length - 1
                             InMenu.FileNmTbl(ix) = .FileNmTbl(it)
                             If .FileNmTbl(it) Then

@@ -1409,9 +1409,9 @@ Module 関数0
             ' The stream is rewound before reading, because the stream for this position may have
             ' been read earlier.
             Ctrl.UnDoStream(Ctrl.Info(Ctrl.Idx)).Seek(0, System.IO.SeekOrigin.Begin)
-            Dim inf2 As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            Dim inf As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
             Dim Tempm() As Menu
-            Tempm = DirectCast(inf2.Deserialize(Ctrl.UnDoStream(Ctrl.Info(Ctrl.Idx))), Menu())
+            Tempm = DirectCast(inf.Deserialize(Ctrl.UnDoStream(Ctrl.Info(Ctrl.Idx))), Menu())
             Dim TempFMenu As Menu
 
             TempFMenu = New Menu
