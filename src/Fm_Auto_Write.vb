@@ -29,7 +29,7 @@ Public Class Fm_Auto_Write
             ' item k.
             For i As Integer = cp.Length - 1 To 0 Step -1
                 'メインウィンドウハンドルが0、またはウィンドウタイトルがnull文字列の時は取り除く
-                If API関係.MainWindowHandle(cp(i)).Equals(IntPtr.Zero) = False AndAlso API関係.MainWindowTitle(cp(i)) <> "" AndAlso API関係.MainWindowTitle(cp(i)) <> "けっとら" Then
+                If API関係.MainWindowHandle(cp(i)).Equals(IntPtr.Zero) = False AndAlso API関係.MainWindowTitle(cp(i)) <> "" AndAlso API関係.MainWindowTitle(cp(i)) <> 設定.AppControl.kTra Then
                     'コンボボックスへ要素を追加する
                     Me.Cb_Process.Items.Add(API関係.MainWindowTitle(cp(i)))
                     ProcessTBL(k) = cp(i).ProcessName

@@ -18,7 +18,7 @@ Public Class SettingsForm
     '       IN  : sender    オブジェクト
     '             e         EventArgs
     '       OUT : nothing
-    '       ᠘  : 設定ﾌｫｰﾑを終了する
+    '       機能 : 設定ﾌｫｰﾑを終了する
     '----------------------------------------------------------------------
     Private Sub Bt_中止_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_中止.Click
         ' Nothing has been assigned to AppControl before this point, so closing here leaves the
@@ -32,7 +32,7 @@ Public Class SettingsForm
     '       IN  : sender    オブジェクト
     '             e         EventArgs
     '       OUT : nothing
-    '       ᠘  : 値設定して終了する
+    '       機能 : 値設定して終了する
     '----------------------------------------------------------------------
     Private Sub Bt_設定_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_設定.Click
         'テキスト項目：数値範囲エラー設定チェック
@@ -122,7 +122,7 @@ Public Class SettingsForm
     '       IN  : sender    オブジェクト
     '             e         EventArgs
     '       OUT : nothing
-    '       ᠘  : フォーム初期処理
+    '       機能 : フォーム初期処理
     '----------------------------------------------------------------------
     Private Sub 設定ﾌｫｰﾑ_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
@@ -189,7 +189,7 @@ Public Class SettingsForm
     '   自動貼り付け：ｷｰ設定変更
     '       IN  : SendKey        ｷｰ
     '       OUT : nothing
-    '       ᠘  : 
+    '       機能 : 
     '----------------------------------------------------------------------
     Private Sub SendKey_Set(ByVal SendKey As Integer)
 
@@ -212,7 +212,7 @@ Public Class SettingsForm
     '   自動貼り付け：ｷｰ設定取得
     '       IN  : nothing
     '       OUT : ｷｰ               ｷｰ
-    '       ᠘  : 
+    '       機能 : 
     '----------------------------------------------------------------------
     Private Function SendKey_Get() As Integer
         ' Starts at 0, so "none" is also the result when no button is checked.
@@ -233,7 +233,7 @@ Public Class SettingsForm
     '   イメージリスト読み込み
     '       IN  : nothing
     '       OUT : nothing
-    '       ᠘  : イメージリスト読み込み
+    '       機能 : イメージリスト読み込み
     '----------------------------------------------------------------------
     Private Sub ColorImage_Read()
         ' Image n fills PB_n. PB_n sits above RB_0n and RB_1n, so the index order must match the
@@ -249,7 +249,7 @@ Public Class SettingsForm
     '   ラジオボタン チェック
     '       IN  : nothing
     '       OUT : nothing
-    '       ᠘  : ラジオボタンを設定している状態でオン
+    '       機能 : ラジオボタンを設定している状態でオン
     '----------------------------------------------------------------------
     Private Sub RB_Button_Check()
         '通常時
@@ -302,7 +302,7 @@ Public Class SettingsForm
     '   ラジオボタンが押されているイメージを返す
     '       IN  : nothing
     '       OUT : BallColor         ボールの色
-    '       ᠘  : 
+    '       機能 : 
     '----------------------------------------------------------------------
     Private Function Ball_Icon_Set() As BallColor
         ' Each later check overwrites the earlier ones. Buttons in GB_通常色 are exclusive, so at
@@ -332,7 +332,7 @@ Public Class SettingsForm
     '   ラジオボタンが押されているイメージを返す（ﾃﾞｰﾀ取得時）
     '       IN  : nothing
     '       OUT : BallColor         ボールの色
-    '       ᠘  : 
+    '       機能 : 
     '----------------------------------------------------------------------
     Private Function Ball_GetIcon_Set() As BallColor
         ' Same mapping as Ball_Icon_Set, read from the GB_Get buttons.
@@ -362,7 +362,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : Enter が押された時のイベント
+    '       機能 : Enter が押された時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_取得数_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_取得数.KeyPress
         ' The upper bound is tested before the lower one. An entry above AutoClipMax gets
@@ -402,7 +402,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : 自動保存のチェックボックスが変わったときに発生
+    '       機能 : 自動保存のチェックボックスが変わったときに発生
     '             保存数の項目を制御
     '----------------------------------------------------------------------
     Private Sub CB_自動取得_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_自動保存.CheckedChanged
@@ -424,7 +424,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : Enter が押された時のイベント
+    '       機能 : Enter が押された時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_変形_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_変形.KeyPress
         If e.KeyChar = vbCr Then
@@ -465,7 +465,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : Enter が押された時のイベント
+    '       機能 : Enter が押された時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_Size_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_Size.KeyPress
         If e.KeyChar = vbCr Then
@@ -497,7 +497,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : サイズ制限のチェックボックスが変わったときに発生
+    '       機能 : サイズ制限のチェックボックスが変わったときに発生
     '             制限サイズの項目を制御
     '----------------------------------------------------------------------
     Private Sub CB_ｻｲｽﾞ制限_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_ｻｲｽﾞ制限.CheckedChanged
@@ -515,7 +515,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : 変形までの時間 ﾌｫｰｶｽが外れた時のイベント
+    '       機能 : 変形までの時間 ﾌｫｰｶｽが外れた時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_変形_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TB_変形.LostFocus
         Dim TmpNo As Integer
@@ -550,7 +550,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : 保存数 ﾌｫｰｶｽが外れた時のイベント
+    '       機能 : 保存数 ﾌｫｰｶｽが外れた時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_取得数_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TB_取得数.LostFocus
         Dim TmpNo As Integer
@@ -581,7 +581,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : ｻｲｽﾞ ﾌｫｰｶｽが外れた時のイベント
+    '       機能 : ｻｲｽﾞ ﾌｫｰｶｽが外れた時のイベント
     '----------------------------------------------------------------------
     Private Sub TB_Size_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TB_Size.LostFocus
         Dim TmpNo As Integer
@@ -608,7 +608,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : CBが変わったとき
+    '       機能 : CBが変わったとき
     '----------------------------------------------------------------------
     Private Sub CB_AutoWrite_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_AutoWrite.CheckedChanged
         'ON
@@ -625,7 +625,7 @@ Public Class SettingsForm
     '       IN  : sender            オブジェクト
     '             e                 イベント
     '       OUT : nothing
-    '       ᠘  : CBが変わったとき
+    '       機能 : CBが変わったとき
     '----------------------------------------------------------------------
     Private Sub CB_LvlDiv_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_LvlDiv.CheckedChanged
         'ON
