@@ -86,6 +86,8 @@ Public Class EntryTests
                         Next
                         Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle AndAlso form.MainMenu.Enabled))
                         Click(Item(form, 1))
+                        ' Mono may leave the bar in menu mode after the edit: the pointer then opens the drop-down and the click closes it.
+                        If Not CType(Item(form, 1), ToolStripMenuItem).DropDown.Visible Then Click(Item(form, 1))
                         Click(Item(form, 1, 1))
                         Assert.Equal("inner1", Shell("xsel", "-b -o"))
                         Assert.Equal({"two", "inner1", "last"}, File_Texts(file))
