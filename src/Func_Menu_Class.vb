@@ -53,8 +53,13 @@ Public Class Func_Menu_Class
         End If
         FMenu.Idx = SelectID.ToString
         ' Mono opens the drop-down on any button; a right click leaves only the context menu open,
-        ' since the edit chosen there rebuilds the items that the drop-down belongs to.
-        HideDropDown()
+        ' since the edit chosen there rebuilds the items that the drop-downs belong to. Closing the
+        ' top-level item's drop-down closes those of the folders inside it.
+        Dim top As ToolStripItem = Me
+        Do While top.OwnerItem IsNot Nothing
+            top = top.OwnerItem
+        Loop
+        CType(top, ToolStripMenuItem).HideDropDown()
         K_Form.ContMenu.Show(Control.MousePosition)
         K_Form.Cont_Menu_Ctrl()
     End Sub

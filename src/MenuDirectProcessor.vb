@@ -448,7 +448,8 @@ Module MenuDirectProcessor
     Public Sub Get_Select_Tool_ID(ByVal InMenu As 設定.Menu, ByRef OutId As System.Text.StringBuilder, ByRef LastMenu As 設定.Menu)
         Try
             For i As Integer = 1 To InMenu.TMenu.Length - 1
-                If CType(InMenu.TMenu(i).MenuBody, Func_Tool_Class).Selected Then
+                ' Under Mono a folder whose drop-down is open is Pressed, not Selected.
+                If CType(InMenu.TMenu(i).MenuBody, Func_Tool_Class).Selected OrElse CType(InMenu.TMenu(i).MenuBody, Func_Tool_Class).Pressed Then
                     ' The path is built as "i,j,k", using the same 1-based numbering as
                     ' FMenu_Tbl_Set. LastMenu ends as the deepest selected entry.
                     OutId.Append("," & i)

@@ -1430,14 +1430,13 @@ Module 関数0
                     ' auto-clip entry lands in slot 4.
                     ReDim Preserve TempFMenu.TMenu(TempFMenu.TMenu.Length)
                     Dim AuMvPos As Integer = Integer.Parse(Move_Auto_Clip_Pos(FMenu)) + 1
-                    For Ct0 As Integer = TempFMenu.TMenu.Length - 2 To 1 Step -1
-                        MenuDirectProcessor.Menu_Tbl_Cpy(TempFMenu.TMenu(Ct0 + 1), TempFMenu.TMenu(Ct0))
-
+                    For Ct0 As Integer = TempFMenu.TMenu.Length - 1 To 1 Step -1
                         If AuMvPos = Ct0 Then
-                            MenuDirectProcessor.Menu_Tbl_Cpy(TempFMenu.TMenu(Ct0), InMenu.TMenu(AuMvPos))
+                            MenuDirectProcessor.Menu_Tbl_Cpy(TempFMenu.TMenu(Ct0), InMenu.TMenu(CInt(Get_Auto_Clip_Pos(InMenu))))
                             Exit For
                         End If
 
+                        MenuDirectProcessor.Menu_Tbl_Cpy(TempFMenu.TMenu(Ct0), TempFMenu.TMenu(Ct0 - 1))
                     Next
 
                 End If

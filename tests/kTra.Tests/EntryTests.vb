@@ -6,7 +6,8 @@ Public Class EntryTests
     <Fact>
     Public Sub Clicking_A_Stored_Text_Puts_It_On_The_Clipboard_At_The_Top_And_In_A_Folder()
         Bar.Run(Sub()
-                    New_Menu(Text_Entry("top"), Folder_Entry("folder", Text_Entry("inner1"), Text_Entry("inner2")))
+                    New_Menu(Text_Entry("top"), Folder_Entry("folder", Text_Entry("inner1"), Text_Entry("inner2"),
+                                                              Folder_Entry("sub", Folder_Entry("subsub", Text_Entry("fourth")), Text_Entry("third"))))
                     With_Bar(Sub(form)
                         Click(Item(form, 1), settle:=0)
                         Assert.True(Wait_Until(Function() form.MainMenu.BackColor = ClipColorControl.ClipGet, 1000))
@@ -16,6 +17,14 @@ Public Class EntryTests
                         Click(Item(form, 2))
                         Click(Item(form, 2, 2))
                         Assert.Equal("inner2", Shell("xsel", "-b -o"))
+
+                        ' Mono leaves the folders whose drop-downs are open Pressed, not Selected.
+                        For Each entry As Integer() In {New Integer() {2, 3, 2}, New Integer() {2, 3, 1, 1}}
+                            For depth As Integer = 1 To entry.Length
+                                Click(Item(form, entry.Take(depth).ToArray))
+                            Next
+                            Assert.Equal(Item(form, entry).Text, Shell("xsel", "-b -o"))
+                        Next
                         Assert.Empty(Messages)
                     End Sub)
                 End Sub)
@@ -158,26 +167,55 @@ Public Class EntryTests
     <Fact>
     Public Sub Undo_After_The_History_Came_Round_Gives_Back_The_Menu_Before_The_Last_Edit()
         Bar.Run(Sub()
+                    Dim file_command As Action(Of MainForm, ToolStripItem) = Sub(form, command)
+                                                                                 Click(form.F_Menu)
+                                                                                 ' Mono may leave the bar in menu mode after an edit, as above.
+                                                                                 If Not form.F_Menu.DropDown.Visible Then Click(form.F_Menu)
+                                                                                 Click(command)
+                                                                             End Sub
+                    Dim texts As Func(Of MainForm, String()) = Function(form) form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray
                     New_Menu(Text_Entry("a"))
                     With_Bar(Sub(form)
                         Dim edit As Action(Of String) = Sub(text)
                                                             FMenu.TMenu = FMenu.TMenu.Concat({Text_Entry(text)}).ToArray
                                                             UnDo_Ent(FMenu, UnDoInfo, OperationScope.All)
                                                         End Sub
-                        Dim undo As Action = Sub()
-                                                 Click(form.F_Menu)
-                                                 Click(form.UnDo_Menu)
-                                             End Sub
                         ' Six snapshots in a history of five: the oldest slot is taken again.
                         For Each text As String In {"b", "c", "d", "e", "f"}
                             edit(text)
                         Next
-                        undo()
+                        file_command(form, form.UnDo_Menu)
                         edit("g")
-                        undo()
-                        Assert.Equal({"ファイル", "a", "b", "c", "d", "e"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
-                        undo()
-                        Assert.Equal({"ファイル", "a", "b", "c", "d"}, form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray)
+                        file_command(form, form.UnDo_Menu)
+                        Assert.Equal({"ファイル", "a", "b", "c", "d", "e"}, texts(form))
+                        file_command(form, form.UnDo_Menu)
+                        Assert.Equal({"ファイル", "a", "b", "c", "d"}, texts(form))
+                        Assert.Empty(Messages)
+                    End Sub)
+
+                    ' A menu opened with no entries: its first snapshot has no auto folder, and undo
+                    ' carries the copies into it, after an entry registered behind the folder or before it.
+                    New_Menu()
+                    With_Bar(Sub(form)
+                        Other_Program_Front()
+                        Copy_Outside("first copy A")
+                        Assert.True(Wait_Until(Function() Auto_Entries.Length = 1))
+                        Copy_Outside("second copy B")
+                        Assert.True(Wait_Until(Function() Auto_Entries.Length = 2))
+                        form.Activate()
+                        Assert.True(Wait_Until(Function() GetForegroundWindow() = form.Handle))
+                        For Each command As ToolStripItem In {form.TM_Ent, form.TM_In}
+                            Click(Item(form, 1), 3)
+                            On_Dialog(Sub(f) CType(f, DataForm).Bt_登録.PerformClick())
+                            Click(command)
+                            Assert.True(Wait_Until(Function() form.MainMenu.Items.Count = 3))
+                            file_command(form, form.UnDo_Menu)
+                            Assert.Equal({"ファイル", MsgTbl.Auto}, texts(form))
+                            Assert.Equal({"second copy B", "first copy A"}, Auto_Entries)
+                        Next
+                        file_command(form, form.ReDo_Menu)
+                        Assert.Equal({"ファイル", "second copy B", MsgTbl.Auto}, texts(form))
+                        Assert.Equal({"second copy B", "first copy A"}, Auto_Entries)
                         Assert.Empty(Messages)
                     End Sub)
                 End Sub)
