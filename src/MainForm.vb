@@ -813,7 +813,7 @@ Partial Public Class MainForm
                     End If
 
                     ' The menu file currently in use cannot be merged into itself.
-                    If fis(0).FullName = AppControl.UseMenuFile Then
+                    If fis(0).FullName = IO.Path.GetFullPath(AppControl.UseMenuFile) Then
                         MsgBox(MsgTbl.MenuUsing)
                         Exit Sub
                     End If

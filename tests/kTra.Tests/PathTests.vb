@@ -35,6 +35,12 @@ Public Class PathTests
                         Assert.Contains(" :  " & saved & vbCrLf, Messages(0))
                         Assert.Contains(" :  menu2.pkTr (", Messages(0))
 
+                        ' The menu in use, kept with a "\" join, is not added to itself.
+                        File_Menu(form, form.Add_Menu, saved)
+                        Assert.True(Wait_Until(Function() Messages.Count = 2))
+                        Assert.Equal(MsgTbl.MenuUsing, Messages(1))
+                        Assert.Equal(3, form.MainMenu.Items.Count)
+
                         Dim made As String = root & "/c/menu3"
                         Directory.CreateDirectory(made)
                         File_Menu(form, form.New_Menu, made)
