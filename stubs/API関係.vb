@@ -143,8 +143,11 @@ Module API関係
                     AppActive = True
                     Send(WM_ACTIVATEAPP, 1)
                 End If
-            ElseIf Form.ActiveForm Is Nothing OrElse Form.ActiveForm Is Target Then
-                ' Activation left for another program, not for another form of this one.
+            ElseIf (Form.ActiveForm Is Nothing OrElse Form.ActiveForm Is Target) AndAlso
+                   Not Application.OpenForms.Cast(Of Form).Any(Function(f) f.Modal AndAlso f.Visible) Then
+                ' Activation left for another program, not for another form of this one. Mono may
+                ' name no active form yet when one of this program's dialogs takes the activation,
+                ' and the program shows all of its forms and dialogs modally.
                 AppActive = False
                 Send(WM_ACTIVATEAPP, 0)
             End If

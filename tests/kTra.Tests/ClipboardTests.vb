@@ -137,6 +137,21 @@ Public Class ClipboardTests
                     New_Menu()
                     With_Bar(Sub(form)
                         AppControl.FormChangeTime = 300
+                        ' The program's own folder dialog, left open past the set time, is not another program.
+                        For i As Integer = 1 To 5
+                            Dim answered As Boolean = False
+                            On_Dialog(Sub(f)
+                                          Pump(600)
+                                          answered = True
+                                          f.Controls.OfType(Of Button).First(Function(b) b.Text = "Cancel").PerformClick()
+                                      End Sub)
+                            Click(form.F_Menu)
+                            ' Mono may leave the bar in menu mode after a dialog: the pointer then opens the drop-down and the click closes it.
+                            If Not form.F_Menu.DropDown.Visible Then Click(form.F_Menu)
+                            Click(form.Open_Menu, settle:=1000)
+                            Assert.True(answered)
+                            Assert.True(form.MainMenu.Visible)
+                        Next
                         Other_Program_Front()
                         Assert.True(Wait_Until(Function() form.PB_Ball.Visible))
                         Assert.False(form.MainMenu.Visible)
