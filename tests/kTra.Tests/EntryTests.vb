@@ -54,11 +54,13 @@ Public Class EntryTests
     <Fact>
     Public Sub Right_Click_Rename_In_A_Folder_Renames_That_Entry_Alone()
         Bar.Run(Sub()
-                    Dim file As String = New_Menu(Text_Entry("inner2"), Folder_Entry("folder", Text_Entry("inner1"), Text_Entry("inner2")))
+                    Dim file As String = New_Menu(Text_Entry("inner2"), Folder_Entry("folder", Text_Entry("inner1"), Folder_Entry("inner2", Text_Entry("deep"))))
                     With_Bar(Sub(form)
                         Click(Item(form, 2))
                         Click(Item(form, 2, 2), 3)
                         Assert.True(form.ContMenu.Visible)
+                        ' A drop-down left open behind the edit took the program down at the next activation change.
+                        Assert.False(CType(Item(form, 2), ToolStripMenuItem).DropDown.Visible)
                         Assert.Equal("2,2", FMenu.Idx)
                         Assert.True(form.TM_Nmchg.Enabled)
 
@@ -69,7 +71,7 @@ Public Class EntryTests
                                   End Sub)
                         Click(form.TM_Nmchg)
                         Assert.True(Wait_Until(Function() Item(form, 2, 2).Text = "renamed"))
-                        Assert.Equal({"inner2", "folder", "inner1", "renamed"}, File_Texts(file))
+                        Assert.Equal({"inner2", "folder", "inner1", "renamed", "deep"}, File_Texts(file))
                         Assert.Empty(Messages)
                     End Sub)
                 End Sub)
