@@ -207,11 +207,18 @@ Friend Module Bar
         On_Dialog(Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick())
     End Sub
 
+    ' Clicks a File menu item. Mono may leave the bar in menu mode after an edit or a dialog: the
+    ' pointer then opens the drop-down and the click closes it, so it is opened again.
+    Friend Sub File_Command(ByVal form As MainForm, ByVal command As ToolStripItem)
+        Click(form.F_Menu)
+        If Not form.F_Menu.DropDown.Visible Then Click(form.F_Menu)
+        Click(command)
+    End Sub
+
     ' Clicks a File menu item that opens the folder dialog, and picks the folder in it.
     Friend Sub File_Menu(ByVal form As MainForm, ByVal command As ToolStripItem, ByVal folder As String)
         Choose_Folder(form, folder)
-        Click(form.F_Menu)
-        Click(command)
+        File_Command(form, command)
     End Sub
 
     ' Brings another program's window (an xterm) to the front, as the user does before copying.

@@ -145,10 +145,7 @@ Public Class ClipboardTests
                                           answered = True
                                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Cancel").PerformClick()
                                       End Sub)
-                            Click(form.F_Menu)
-                            ' Mono may leave the bar in menu mode after a dialog: the pointer then opens the drop-down and the click closes it.
-                            If Not form.F_Menu.DropDown.Visible Then Click(form.F_Menu)
-                            Click(form.Open_Menu, settle:=1000)
+                            File_Command(form, form.Open_Menu)
                             Assert.True(answered)
                             Assert.True(form.MainMenu.Visible)
                         Next

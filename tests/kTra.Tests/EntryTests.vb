@@ -169,12 +169,6 @@ Public Class EntryTests
     <Fact>
     Public Sub Undo_After_The_History_Came_Round_Gives_Back_The_Menu_Before_The_Last_Edit()
         Bar.Run(Sub()
-                    Dim file_command As Action(Of MainForm, ToolStripItem) = Sub(form, command)
-                                                                                 Click(form.F_Menu)
-                                                                                 ' Mono may leave the bar in menu mode after an edit, as above.
-                                                                                 If Not form.F_Menu.DropDown.Visible Then Click(form.F_Menu)
-                                                                                 Click(command)
-                                                                             End Sub
                     Dim texts As Func(Of MainForm, String()) = Function(form) form.MainMenu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray
                     New_Menu(Text_Entry("a"))
                     With_Bar(Sub(form)
@@ -186,11 +180,11 @@ Public Class EntryTests
                         For Each text As String In {"b", "c", "d", "e", "f"}
                             edit(text)
                         Next
-                        file_command(form, form.UnDo_Menu)
+                        File_Command(form, form.UnDo_Menu)
                         edit("g")
-                        file_command(form, form.UnDo_Menu)
+                        File_Command(form, form.UnDo_Menu)
                         Assert.Equal({"ファイル", "a", "b", "c", "d", "e"}, texts(form))
-                        file_command(form, form.UnDo_Menu)
+                        File_Command(form, form.UnDo_Menu)
                         Assert.Equal({"ファイル", "a", "b", "c", "d"}, texts(form))
                         Assert.Empty(Messages)
                     End Sub)
@@ -211,11 +205,11 @@ Public Class EntryTests
                             On_Dialog(Sub(f) CType(f, DataForm).Bt_登録.PerformClick())
                             Click(command)
                             Assert.True(Wait_Until(Function() form.MainMenu.Items.Count = 3))
-                            file_command(form, form.UnDo_Menu)
+                            File_Command(form, form.UnDo_Menu)
                             Assert.Equal({"ファイル", MsgTbl.Auto}, texts(form))
                             Assert.Equal({"second copy B", "first copy A"}, Auto_Entries)
                         Next
-                        file_command(form, form.ReDo_Menu)
+                        File_Command(form, form.ReDo_Menu)
                         Assert.Equal({"ファイル", "second copy B", MsgTbl.Auto}, texts(form))
                         Assert.Equal({"second copy B", "first copy A"}, Auto_Entries)
                         Assert.Empty(Messages)
